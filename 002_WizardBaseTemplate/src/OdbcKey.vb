@@ -1,0 +1,110 @@
+Imports WizardBaseTemplate.Enumerations
+Imports Microsoft.Win32
+
+''' <summary>
+''' Snapshot of one ODBC data source, read from the registry when it is built with a name. The
+''' parameterless constructor reads nothing and leaves Exist False.
+''' </summary>
+Public Class OdbcKey
+    Public Property DsnName() As String
+    Public Property DsnType() As DataSourceType
+    Public Property Exist() As Boolean
+    'Parametri Visibili attraverso la System.RegistryKey
+    Public Property dbServerInstance() As String
+    Public Property dbDatabaseName() As String
+    Public Property trusted_connection() As Boolean
+    Public Property dbUser() As String
+    'Parametri Visibili attraverso la CurrentUser.RegistryKey
+    Public Property dbDriver() As String
+    '------------------------------------------------------------------------------
+    Public Sub New()
+        DsnName = ""
+        DsnType = DataSourceType.System
+    End Sub
+
+    Public Sub New(ByVal nome As String, ByVal tipo As DataSourceType)
+        DsnName = nome
+        DsnType = tipo
+        ' Exist takes the result of GetParameters, which is False for an empty name or when
+        ' reading the registry throws.
+        If GetParameters() Then
+            Exist = True
+        Else
+            Exist = False
+        End If
+    End Sub
+
+    Public Sub Update()
+
+    End Sub
+
+    Private Function GetParameters() As Boolean
+        Dim reg_primary As RegistryKey
+        Dim reg_secondary As RegistryKey
+        If Not DsnName = "" Then
+            ' User data sources are read under HKEY_CURRENT_USER and any other type under
+            ' HKEY_LOCAL_MACHINE. Both keys are opened read-only.
+            If DsnType = DataSourceType.User Then
+                'apri la cartella sotto user
+                reg_primary = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
+                ' apri la cartella secondaria
+                reg_secondary = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+                reg_secondary = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+            Else
+                'apri la cartella sotto system
+                reg_primary = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
+                ' apri la cartella secondaria
+                reg_secondary = My.Computer.Registry.LocalMachine.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+            End If
+
+            ' These are reset before reading, so a value absent from the registry leaves an empty
+            ' string or False.
+            dbServerInstance = ""
+            dbDatabaseName = ""
+            trusted_connection = False
+            dbUser = ""
+            dbDriver = ""
+            Try
+                ' se la cartella primaria esiste allora
+                If Not reg_primary Is Nothing Then
+                    'recupera tutte le configurazioni
+                    For Each val As String In reg_primary.GetValueNames()
+                        Select Case val
+                            Case "Trusted_Connection" ' trusted connection
+                                ' Only the text YES, in any letter case, sets trusted_connection;
+                                ' any other value leaves it False.
+                                If reg_primary.GetValue(val).ToString.ToUpper = "YES" Then
+                                    trusted_connection = True
+                                End If
+                            Case "LastUser" ' database User
+                                dbUser = reg_primary.GetValue(val).ToString
+                            Case "Database" 'database name
+                                dbDatabaseName = reg_primary.GetValue(val).ToString
+                            Case "Server" ' Machine Name and Instance
+                                dbServerInstance = reg_primary.GetValue(val).ToString
+                        End Select
+                    Next
+                Else
+                    Return True
+                End If
+                ' se la cartella secondaria esiste, allora 
+                If Not reg_secondary Is Nothing Then
+                    ' The driver is the data of the value whose name equals DsnName in the ODBC
+                    ' Data Sources list. If no name matches, dbDriver stays empty.
+                    For Each val As String In reg_secondary.GetValueNames()
+                        If val = DsnName Then
+                            dbDriver = reg_secondary.GetValue(val).ToString
+                        End If
+                    Next
+                End If
+                Return True
+            Catch ex As Exception
+                ' A registry read error is shown in a message box and reported as False.
+                MsgBox("exception: " & ex.Message)
+                Return False
+            End Try
+        Else
+            Return False
+        End If
+    End Function
+End Class
