@@ -351,7 +351,7 @@ Public Class StartClass
                 VariableList.Add("OEE_CnnString_OEE")
 
                 '--Crea la variabile OEE_EnableRec_OEE
-                CreateVariable(realtimedbdoc, "OEE_EnableRec_OEE", Enumerations.eVariableType.enum_VAR_TYPE_BOOL, "", "OEE")
+                CreateVariable(realtimedbdoc, "OEE_EnableRec_OEE", Enumerations.eVariableType.enum_VAR_TYPE_BIT, "", "OEE")
                 ' Crea_DataLogger uses this variable as each datalogger's EnableTime variable.
                 VariableList.Add("OEE_EnableRec_OEE")
 
@@ -1182,7 +1182,7 @@ Public Class StartClass
                 For i = 0 To macchList.Count - 1
 
                     '-- Crea il Datalogger per l'analisi a stratificazione delle performances.
-                    dataLoggerName = "OEE_" & macchList(i).NomeValidato()
+                    dataLoggerName = "OEE_" & macchList(i).NomeValidato
                     ' An existing logger with this name keeps its settings, but its columns are
                     ' cleared and rebuilt below.
                     CreateDatalogger(recipedbdoc, dataLoggerName, "OEE_EnableRec_OEE")

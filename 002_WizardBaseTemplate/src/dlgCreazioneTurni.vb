@@ -34,8 +34,8 @@ Public Class dlgCreazioneTurni
         ' The columns are created only once. Later calls just empty and refill the same table.
         If tab.Columns.Count = 0 Then
             tab.Columns.Add("Turno", GetType(System.String))
-            tab.Columns.Add("Inizio", GetType(System.Date))
-            tab.Columns.Add("Fine", GetType(System.Date))
+            tab.Columns.Add("Inizio", GetType(Date))
+            tab.Columns.Add("Fine", GetType(Date))
         End If
         If tab.Rows.Count > 0 Then
             tab.Rows.Clear()

@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports WizardBaseTemplate.WizardFramework
 Imports System.Data
 
 
@@ -23,7 +22,7 @@ Public Class ucStep8_ALM
 
 #Region " Public Methods "
 
-    Public Function EnterAction() As Integer Implements WizardFramework.IWizardUserControl.EnterAction
+    Public Function EnterAction() As Integer Implements IWizardUserControl.EnterAction
         LoadALM()
         Dim MainCaption As String = commonFunc.SetCaptions(Me)
         ' When SetCaptions returns Nothing, the main caption is left unchanged.
@@ -44,7 +43,7 @@ Public Class ucStep8_ALM
 
     
 
-    Public Function ExitAction() As Integer Implements WizardFramework.IWizardUserControl.ExitAction
+    Public Function ExitAction() As Integer Implements IWizardUserControl.ExitAction
         Dim ret As Integer
         Dim mrt As MsgBoxResult
         Dim Msg As String

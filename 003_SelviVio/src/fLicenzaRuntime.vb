@@ -108,32 +108,32 @@ Me.FormClosing
             lblNonValida.Visible = False
 
             Select Case Lic.CheckLicenseStatus
-                Case enCheckLicResult.CheckLic_Valida
+                Case enCheckLicResult.crValid
                     cmdInfo.Enabled = True
                     lblValida.Visible = True
-                Case enCheckLicResult.CheckLic_Scaduta
+                Case enCheckLicResult.crExpired
                     cmdInfo.Enabled = True
                     lblScaduta.Visible = True
-                Case enCheckLicResult.CheckLic_NoMov
+                Case enCheckLicResult.crNoMovicon
                     cmdInfo.Enabled = False
                     lblNoMovicon.Visible = True
-                Case enCheckLicResult.CheckLic_NoPresent
+                Case enCheckLicResult.crNotPresent
                     cmdInfo.Enabled = False
                     lblNonPresente.Visible = True
-                Case enCheckLicResult.CheckLic_NoValida
+                Case enCheckLicResult.crNotValid
                     cmdInfo.Enabled = False
                     lblNonValida.Visible = True
 
-                Case enCheckLicResult.CheckLic_ErrorNumOEE
+                Case enCheckLicResult.crOutOfOEE
                     cmdInfo.Enabled = True
                     lblNumOEE.Visible = True
-                Case enCheckLicResult.CheckLic_ErrorNumStates
+                Case enCheckLicResult.crOutOfStates
                     cmdInfo.Enabled = True
                     lblNumStati.Visible = True
  
             End Select
 
-            If Lic.CheckLicenseStatus = enCheckLicResult.CheckLic_Valida Then
+            If Lic.CheckLicenseStatus = enCheckLicResult.crValid Then
                 timDemoMode.Enabled = False
             Else
                 ' Attiva il timer di sicurezza in ogni caso
