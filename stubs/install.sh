@@ -4,3 +4,4 @@ set -e
 cd "$(dirname "$0")"
 sh scada-licence/install.sh
 if [ -f sqlserver/setup.sh ]; then bash sqlserver/setup.sh; fi
+sh devenv/install.sh
