@@ -1389,6 +1389,18 @@ class Server(socketserver.ThreadingTCPServer):
     daemon_threads = True
 
 
+class BrowserHandler(socketserver.BaseRequestHandler):
+    """SQL Server Browser (SSRP, UDP 1434): answers CLNT_BCAST_EX / CLNT_UCAST_EX (0x02, 0x03)
+    with this server's one default instance, so a client's server list finds it."""
+    def handle(self):
+        data, sock = self.request
+        if data[:1] in (b"\x02", b"\x03"):
+            info = "ServerName;localhost;InstanceName;MSSQLSERVER;IsClustered;No;Version;%s;tcp;%d;;" % (
+                Session.last_version, self.server.tds_port)
+            body = info.encode("ascii")
+            sock.sendto(b"\x05" + struct.pack("<H", len(body)) + body, self.client_address)
+
+
 def main():
     ap = argparse.ArgumentParser(description="TDS (SQL Server protocol) stand-in on PostgreSQL")
     ap.add_argument("--host", default="127.0.0.1")
@@ -1400,6 +1412,9 @@ def main():
     logging.basicConfig(filename=a.log, level=logging.DEBUG if a.debug else logging.INFO,
                         format="%(asctime)s %(levelname)s %(message)s")
     srv = Server((a.host, a.port), Handler)
+    browser = socketserver.ThreadingUDPServer((a.host, 1434), BrowserHandler)
+    browser.tds_port = a.port
+    threading.Thread(target=browser.serve_forever, daemon=True).start()
 
     def on_term(_sig, _frame):
         raise SystemExit(0)
