@@ -7,11 +7,11 @@ Public Class Dialogs
     Implements IDisposable
 
     Public ReadOnly Messages As New List(Of String)
-    Private ReadOnly answer As DialogResult
+    Public Answer As DialogResult
     Private WithEvents tmr As New Timer With {.Interval = 50}
 
     Public Sub New(Optional ByVal answer As DialogResult = DialogResult.OK)
-        Me.answer = answer
+        Me.Answer = answer
         tmr.Start()
     End Sub
 
@@ -20,7 +20,7 @@ Public Class Dialogs
             If f.GetType().Name = "MessageBoxForm" Then
                 Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Messages.Add(CStr(text.GetValue(f)))
-                f.DialogResult = answer
+                f.DialogResult = Answer
             End If
         Next
     End Sub

@@ -855,7 +855,7 @@ Public Class cLicenza
     End Function
 
     ' FUNZIONI DI SCRITTURA E LETTURA DELLE CHIAVI LICENZA NELL'APPOSITO DATABASE
-    Public Function ScriviLicenzaStatica(ByVal KEY As String, ByVal SchemaName As String, ByVal mess As String) As Boolean
+    Public Function ScriviLicenzaStatica(ByVal KEY As String, ByVal SchemaName As String, ByRef mess As String) As Boolean
         Dim cmd As OdbcCommand
         Dim Res As Integer
 

@@ -55,10 +55,10 @@ Public Class cMACC
         DG.Columns.Insert(5, CreateDgCombo("trk2.tUDM", "Codice", "ID", "ID_UDM_In"))
         DG.Columns.Remove("ID_UDM_Out")
         DG.Columns.Insert(6, CreateDgCombo("trk2.tUDM", "Codice", "ID", "ID_UDM_Out"))
-        DG.Columns.Remove("IDLogicaconteggio")
+        DG.Columns.Remove("IDLogicaConteggio")
         ' The counting logic combo shows the column for the current Language_ID and lists only
         ' active logics, with no active/inactive suffix.
-        DG.Columns.Insert(3, CreateDgCombo("tPrLogicaConteggio", "Descrizione", "ID", "IDLogicaconteggio", False, Language_ID))
+        DG.Columns.Insert(3, CreateDgCombo("tPrLogicaConteggio", "Descrizione", "ID", "IDLogicaConteggio", False, Language_ID))
 
         ' Column 0 is ID.
         DG.Columns(0).Visible = False

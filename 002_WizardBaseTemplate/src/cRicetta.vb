@@ -111,14 +111,17 @@ Public Class cRicetta
     Public Function CloneRow(ByVal DG As DataGridView)
         Dim warningMsg As String = ""
         If DG.SelectedRows.Count = 1 Then
-            ' The copied ItemArray repeats Descrizione, so uniqueness is lifted until the "-2"
-            ' suffix is applied.
+            ' The copied ItemArray repeats Codice and Descrizione, so uniqueness is lifted until
+            ' the "-2" suffix is applied.
             tRicetta.Columns("Descrizione").Unique = False
+            tRicetta.Columns("Codice").Unique = False
             ' The selected grid index is used as the table index, so grid and table row order must
             ' match.
             Dim drNew As DataRow = tRicetta.Rows.Add(tRicetta.Rows(DG.SelectedRows.Item(0).Index).ItemArray)
             drNew.Item("Descrizione") = tRicetta.Rows(DG.SelectedRows.Item(0).Index).Item("Descrizione") & "-2"
+            drNew.Item("Codice") = Trim(tRicetta.Rows(DG.SelectedRows.Item(0).Index).Item("Codice")) & "-2"
             tRicetta.Columns("Descrizione").Unique = True
+            tRicetta.Columns("Codice").Unique = True
         ElseIf DG.SelectedRows.Count = 0 Then
             warningMsg = commonFunc.GetCaption("msgRICDupErr1")
         Else

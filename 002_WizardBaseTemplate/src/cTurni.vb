@@ -38,8 +38,8 @@ Public Class cTurni
         With DG
             .Refresh()
             .Columns(0).ReadOnly = True
-            .Columns.Remove("Weekday")
-            .Columns.Insert(3, commonFunc.CreateDgCombo("trk2.vwWizDaysOfWeek", "Giorno", "Weekday", "Weekday", False, commonFunc.Language_ID))
+            .Columns.Remove("WeekDay")
+            .Columns.Insert(3, commonFunc.CreateDgCombo("trk2.vwWizDaysOfWeek", "Giorno", "Weekday", "WeekDay", False, commonFunc.Language_ID))
             .Columns("ID").Visible = False
             .Columns("Resource").Visible = False
             .Columns("HHStart").Visible = False
@@ -53,7 +53,7 @@ Public Class cTurni
             .Columns("OraInizio").DefaultCellStyle.Format = "HH:mm"
             .Columns("OraFine").DefaultCellStyle.Format = "HH:mm"
             .Columns("ShiftCode").Width = 184
-            .Columns("Weekday").Width = 190
+            .Columns("WeekDay").Width = 190
             .Columns("OraInizio").Width = 184
             .Columns("OraFine").Width = 183
 

@@ -1,0 +1,232 @@
+Imports System.Data.Odbc
+Imports WizardBaseTemplate
+
+''' <summary>
+''' Wizard pages 4 to 10 on the restored OEE database, in the wizard's order: each page's
+''' EnterAction, its grid's table, its Save button and its ExitAction, as the wizard joins them.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class PageTests
+
+    Private host As Form
+    ''' <summary>Answers every message box of a test and records its text.</summary>
+    Private answers As Dialogs
+    Private Shared caption As String
+
+    Private Shared Sub SetCaption(ByVal text As String)
+        caption = text
+    End Sub
+
+    ''' <summary>Puts the page in a window, as the wizard's main panel does, and enters it.</summary>
+    Private Function Enter(Of T As {UserControl, IWizardUserControl})(ByVal page As T) As T
+        host = New Form With {.Size = New Drawing.Size(1100, 600)}
+        page.Dock = DockStyle.Fill
+        host.Controls.Add(page)
+        host.BindingContext = New BindingContext()
+        ' Rows are added to the grids' tables here, not typed into the grids' new-row line, which
+        ' Mono's DataGridView commits on its own (see README).
+        For Each grid In page.Controls.OfType(Of DataGridView)()
+            grid.AllowUserToAddRows = False
+        Next
+        Assert.AreEqual(0, page.EnterAction())
+        Return page
+    End Function
+
+    <SetUp>
+    Public Sub Answer()
+        answers = New Dialogs()
+    End Sub
+
+    ''' <summary>Clicks a button of the page (the page is not on screen).</summary>
+    Private Shared Sub Click(ByVal button As Button)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
+
+    <TearDown>
+    Public Sub CloseHost()
+        answers.Dispose()
+        If host IsNot Nothing Then host.Dispose()
+    End Sub
+
+    Private Shared Function Scalar(ByVal sql As String) As Object
+        Using cmd As New OdbcCommand(sql, commonFunc.odbcConn)
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Shared Function AddRow(ByVal table As DataTable, ByVal ParamArray values() As Object) As DataRow
+        Dim row As DataRow = table.NewRow()
+        For i As Integer = 0 To values.Length - 1 Step 2
+            row(CStr(values(i))) = values(i + 1)
+        Next
+        table.Rows.Add(row)
+        Return row
+    End Function
+
+    <Test, Order(4)>
+    Public Sub Page4_Units_AddSaveEdit_WithExitCodesAndRules()
+        Dim page = Enter(New ucStep4_UDM(AddressOf SetCaption))
+        Assert.AreEqual(GetCaption("ucStep4_UDM"), caption)
+        Dim units As DataTable = page.dgUDM.DataSource
+        Assert.AreEqual(5, units.Rows.Count)
+
+        AddRow(units, "Codice", "BOX", "Descrizione", "Scatole")
+        AddRow(units, "Codice", "CT", "Descrizione", "Cartoni")
+        Assert.Throws(Of ConstraintException)(Sub() AddRow(units, "Codice", "BOX", "Descrizione", "Altro"))
+        Assert.Throws(Of NoNullAllowedException)(Sub() AddRow(units, "Codice", "XX"))
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(2, page.ExitAction())
+            Assert.AreEqual({GetCaption("msgUDMExitErr2")}, answers.Messages.ToArray())
+
+        Click(page.cmdSaveUDM)
+        Assert.AreEqual(0, page.ExitAction())
+        Dim box As DataRow = units.Select("Codice = 'BOX'")(0)
+        Dim boxId As Integer = box("ID")
+        box("Descrizione") = "Scatole grandi"
+        Click(page.cmdSaveUDM)
+        Assert.AreEqual("Scatole grandi", Scalar("select Descrizione from trk2.tUDM where ID = " & boxId))
+        Assert.AreEqual(7, units.Rows.Count)
+    End Sub
+
+    <Test, Order(5)>
+    Public Sub Page5_Machines_SavedAndNextFillsMachineList()
+        Dim page = Enter(New ucStep5_MACC(AddressOf SetCaption))
+        Dim machines As DataTable = page.dgMAC.DataSource
+        Dim unitCombo As DataGridViewComboBoxColumn = page.dgMAC.Columns("ID_UDM_Base")
+        Dim unitItems As DataTable = unitCombo.DataSource
+        Assert.AreEqual(1, unitItems.Select("Codice = 'PZ - " & GetCaption("msgAttivo") & "'").Length)
+        Dim pz As Integer = Scalar("select ID from trk2.tUDM where Codice = 'PZ'")
+
+        AddRow(machines, "Codice", "Press #1", "Descrizione", "Pressa 1", "IDLogicaConteggio", 1, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
+        AddRow(machines, "Codice", "Line-2", "Descrizione", "Linea 2", "IDLogicaConteggio", 3, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(2, page.ExitAction())
+            Assert.AreEqual({GetCaption("msgMACExitErr2")}, answers.Messages.ToArray())
+        Click(page.cmdSalvaMAC)
+        Assert.AreEqual(0, page.ExitAction())
+
+        Dim press = StartClass.macchList.Single(Function(m) m.Nome = "Press #1")
+        Assert.AreEqual("Press_1", press.NomeValidato)
+        Assert.AreEqual(enLogicaConteggio.lcLordiBuoni, press.LogicaConteggio)
+        Assert.AreEqual(Scalar("select ID from dbo.tPrRisorsa where Codice = 'Press #1'"), press.ID)
+        Assert.AreEqual(enLogicaConteggio.lcBuoniScarto, StartClass.macchList.Single(Function(m) m.Nome = "Line-2").LogicaConteggio)
+    End Sub
+
+    <Test, Order(6)>
+    Public Sub Page6_Recipes_SaveAndCopy()
+        Dim page = Enter(New ucStep6_RIC(AddressOf SetCaption))
+        Dim recipes As DataTable = page.dgRicette.DataSource
+        AddRow(recipes, "Codice", "R1", "Descrizione", "Ricetta 1", "fattoreMoltIn", 1, "fattoreMoltOut", 1)
+        Click(page.cmdSalvaRIC)
+
+        page.dgRicette.ClearSelection()
+        page.dgRicette.Rows(recipes.Rows.IndexOf(recipes.Select("Codice = 'R1'")(0))).Selected = True
+        Click(page.cmdDuplicaRIC)
+        Dim copy As DataRow = recipes.Select("Descrizione = 'Ricetta 1-2'").Single()
+        Assert.AreEqual("R1-2", Trim(copy("Codice")))
+        Click(page.cmdSalvaRIC)
+        Assert.AreEqual(0, page.ExitAction())
+        Assert.AreEqual(2, Scalar("select count(*) from trk2.tRicette where Descrizione like 'Ricetta 1%'"))
+    End Sub
+
+    <Test, Order(7)>
+    Public Sub Page7_RecipeLinks_PerMachine_UntilEveryMachineHasOne()
+        Dim page = Enter(New ucStep7_REL(AddressOf SetCaption))
+        Dim recipe As Integer = Scalar("select ID from trk2.tRicette where Codice = 'R1'")
+        answers.Messages.Clear()
+            For Each machine As DataRowView In page.cmbMacc.Items
+                page.cmbMacc.SelectedItem = machine
+                Dim links As DataTable = page.dgRelMac.DataSource
+                AddRow(links, "IDRicetta", recipe, "CodiceRicetta", "R1", "IdealRunRate", 60)
+                Assert.AreEqual(2, page.ExitAction())
+                Click(page.cmdSalvaRel)
+                If machine Is page.cmbMacc.Items(0) Then Assert.AreEqual(3, page.ExitAction())
+            Next
+        Assert.AreEqual({"msgRELExitErr2", "msgRELExitErr3", "msgRELExitErr2"}.Select(Function(k) GetCaption(k)).ToArray(), answers.Messages.ToArray())
+        Assert.AreEqual(0, page.ExitAction())
+    End Sub
+
+    <Test, Order(8)>
+    Public Sub Page8_Alarms_DuplicateNumbering_AndExitQuestions()
+        Dim page = Enter(New ucStep8_ALM(AddressOf SetCaption))
+        answers.Messages.Clear() : answers.Answer = DialogResult.No
+            Assert.AreEqual(1, page.ExitAction())
+        page.cmbAllarmiMacc.SelectedIndex = 0
+        Dim alarms As DataTable = page.dgAllarmi.DataSource
+        AddRow(alarms, "ID_Resource_Alarm", 0, "Descrizione", "Pump", "ValoreAllarme", CByte(1))
+        AddRow(alarms, "ID_Resource_Alarm", 1, "Descrizione", "Pump-2", "ValoreAllarme", CByte(1))
+        page.dgAllarmi.ClearSelection()
+        page.dgAllarmi.Rows(0).Selected = True
+        Click(page.cmdDuplicaAllarme)
+        Dim copy As DataRow = alarms.Rows(2)
+        Assert.AreEqual("Pump-2-2", copy("Descrizione"))
+        Assert.AreEqual(2, copy("ID_Resource_Alarm"))
+
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(2, page.ExitAction())
+        Click(page.cmdSalvaAllarmi)
+        answers.Messages.Clear() : answers.Answer = DialogResult.No
+            Assert.AreEqual(3, page.ExitAction())
+            Assert.AreEqual(GetCaption("msgALMExitErr3"), answers.Messages.Single())
+        answers.Messages.Clear() : answers.Answer = DialogResult.Yes
+            Assert.AreEqual(0, page.ExitAction())
+        Assert.AreEqual(3, Scalar("select count(*) from trk2.tStatusLogCfg where ID_Resource = " & CInt(page.cmbAllarmiMacc.SelectedValue)))
+    End Sub
+
+    <Test, Order(9)>
+    Public Sub Page9_Shifts_CreateCopyAndExit()
+        Dim page = Enter(New ucStep9_TURNI(AddressOf SetCaption))
+        Dim machines = page.cmbTurniMacc.Items.Cast(Of DataRowView)().Select(Function(r) CInt(r("ID"))).ToArray()
+        page.cmbTurniMacc.SelectedIndex = 0
+        Dim shifts As DataTable = page.dgTurni.DataSource
+        Dim turni = CType(GetType(ucStep9_TURNI).GetField("_TURNI", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(page), cTurni)
+
+        Dim template As New DataTable
+        template.Columns.Add("Turno", GetType(String))
+        template.Columns.Add("Inizio", GetType(Date))
+        template.Columns.Add("Fine", GetType(Date))
+        template.Rows.Add("1", Date.Parse("06:00"), Date.Parse("06:00"))
+        turni.CreaTurni(template)
+        Dim day As DataRow = shifts.Rows(0)
+        Assert.AreEqual(1440, day("DurationMin"))
+        Assert.AreEqual(True, day("EndsNextDay"))
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(2, page.ExitAction())
+        Click(page.cmdSalvaTurni)
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(3, page.ExitAction())
+
+        turni.CopiaSuMacchina(machines(1))
+        Assert.AreEqual(0, page.ExitAction())
+        Assert.AreEqual(7, Scalar("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = " & machines(1)))
+    End Sub
+
+    <Test, Order(10)>
+    Public Sub Page10_IO_RequiredFieldsFollowCountingLogic_AndExitNamesTheMachine()
+        Dim project = Path.Combine(Path.GetTempPath(), "PageTests")
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "..", "stubs", "scada-project"), project, True)
+        StartClass.projectSettings.ProjectFileInfoObj = New FileInfo(Path.Combine(project, "OeeDemo.movprj"))
+        StartClass.projectSettings.ProjectName = "OeeDemo"
+        StartClass.tagList = New List(Of String) From {"", "Press1_PiecesTotal", "Press1_PiecesGood"}
+        Dim page = Enter(New ucStep10_IO(AddressOf SetCaption))
+        For i As Integer = 0 To page.cmbIOMacc.Items.Count - 1
+            page.cmbIOMacc.SelectedIndex = i
+            Dim machine As DataRowView = page.cmbIOMacc.Items(i)
+            Dim logic = StartClass.macchList.Single(Function(m) m.ID = CInt(machine("ID"))).LogicaConteggio
+            Dim fields As DataTable = page.dgIO.DataSource
+            Dim required = fields.Select("Obbligatorio = 1").Select(Function(r) CStr(r("NomeCampo"))).OrderBy(Function(n) n).ToArray()
+            Assert.AreEqual(If(logic = enLogicaConteggio.lcLordiBuoni, {"PzOK", "PzTot"}, {"PzOK", "PzSC"}), required)
+        Next
+
+        answers.Messages.Clear() : answers.Answer = DialogResult.OK
+            Assert.AreEqual(2, page.ExitAction())
+            StringAssert.EndsWith(CStr(CType(page.cmbIOMacc.Items(0), DataRowView)("Descrizione")), answers.Messages.Single())
+        For i As Integer = 0 To page.cmbIOMacc.Items.Count - 1
+            For Each row As DataRow In StartClass.IOTable(i).Select("Obbligatorio = 1")
+                row("TagMovicon") = "Press1_PiecesTotal"
+            Next
+        Next
+        Assert.AreEqual(0, page.ExitAction())
+    End Sub
+
+End Class
