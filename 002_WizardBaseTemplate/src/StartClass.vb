@@ -1071,7 +1071,7 @@ Public Class StartClass
 
                     ' With a single machine, previous and next both point to the machine itself.
                     If macchList.Count = 1 Then
-                        apotStr = "OEE_" & macchList(0).Nome.Trim()
+                        apotStr = "OEE_" & macchList(0).NomeValidato
                         s = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, apotStr)
                         x.substitutionList.Add(s)
                         s = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, apotStr)
@@ -1081,14 +1081,11 @@ Public Class StartClass
                         ' previous and index 2 gets index 0 as next. IIf evaluates both branches,
                         ' which is harmless here because both are plain integers.
                         apotIndex = IIf(i - 1 < 0, macchList.Count - 1, i - 1)
-                        ' Prev and next are built from Nome.Trim, while variable and datalogger
-                        ' names come from NomeValidato. The screen links match those names only
-                        ' when the two agree.
-                        apotStr = "OEE_" & macchList(apotIndex).Nome.Trim()
+                        apotStr = "OEE_" & macchList(apotIndex).NomeValidato
                         s = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, apotStr)
                         x.substitutionList.Add(s)
                         apotIndex = IIf(i + 1 >= macchList.Count, 0, i + 1)
-                        apotStr = "OEE_" & macchList(apotIndex).Nome.Trim()
+                        apotStr = "OEE_" & macchList(apotIndex).NomeValidato
                         s = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, apotStr)
                         x.substitutionList.Add(s)
                     End If

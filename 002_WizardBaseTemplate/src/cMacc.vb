@@ -154,7 +154,9 @@ Public Class cMACC
 
         macchList.Clear()
 
-        For Each lRow As DataRow In tMACC.Rows
+        ' In Descrizione order, the order of the machine lists of the later pages: IOTable(i),
+        ' filled in page 10's list order, belongs to macchList(i).
+        For Each lRow As DataRow In tMACC.Select("", "Descrizione", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
             ' Verifica che non siano state create "nuove" macchine e che non siano state modificate
             If lRow.RowState <> DataRowState.Unchanged Then
                 Return 2
