@@ -4,5 +4,5 @@ set -e
 cd "$(dirname "$0")"
 sh scada-licence/install.sh
 sh movicon/install.sh
-if [ -f sqlserver/setup.sh ]; then bash sqlserver/setup.sh; fi
+bash sqlserver/setup.sh
 sh devenv/install.sh

@@ -1076,11 +1076,19 @@ class Session(object):
 
     # ---- RESTORE / BACKUP -----------------------------------------------------------------
 
-    def pg_env(self):
+    def pg_tool(self, program, args, statement):
+        """Runs psql or pg_dump as the logged-in role; a failure ends the T-SQL statement as
+        SQL Server's error 3013 does, with the tool's last message."""
         env = dict(os.environ)
         env["PGPASSWORD"] = self.password
         env.pop("PGSERVICE", None)
-        return env
+        p = subprocess.run([program, "-h", PG_HOST, "-p", str(PG_PORT), "-U", self.user] + args,
+                           env=env, stdin=subprocess.DEVNULL,
+                           stdout=subprocess.PIPE, stderr=subprocess.PIPE, timeout=3600)
+        if p.returncode != 0:
+            msg = p.stderr.decode("utf-8", "replace").strip().splitlines()
+            raise TdsError("%s is terminating abnormally. %s" %
+                           (statement, msg[-1] if msg else "%s exit %d" % (program, p.returncode)), 3013)
 
     def restore(self, info, resp):
         name = info["db"]
@@ -1112,14 +1120,8 @@ class Session(object):
                 run_compat(conn, pgdb)
             finally:
                 conn.close()
-            p = subprocess.run(["psql", "-X", "-q", "-v", "ON_ERROR_STOP=1", "-h", PG_HOST,
-                                "-p", str(PG_PORT), "-U", self.user, "-d", pgdb, "-f", path],
-                               env=self.pg_env(), stdin=subprocess.DEVNULL,
-                               stdout=subprocess.PIPE, stderr=subprocess.PIPE, timeout=3600)
-            if p.returncode != 0:
-                msg = p.stderr.decode("utf-8", "replace").strip().splitlines()
-                raise TdsError("RESTORE DATABASE is terminating abnormally. %s" %
-                               (msg[-1] if msg else "psql exit %d" % p.returncode), 3013)
+            self.pg_tool("psql", ["-X", "-q", "-v", "ON_ERROR_STOP=1", "-d", pgdb, "-f", path],
+                         "RESTORE DATABASE")
         except Exception as e:
             log.warning("spid %d: restore failed, dropping %s: %s", self.spid, pgdb, e)
             try:
@@ -1148,15 +1150,8 @@ class Session(object):
         fd, tmp = tempfile.mkstemp(prefix=".backup-", dir=folder)
         os.close(fd)
         try:
-            p = subprocess.run(["pg_dump", "--no-owner", "--no-privileges", "--schema=dbo",
-                                "--schema=trk2", "-h", PG_HOST, "-p", str(PG_PORT),
-                                "-U", self.user, "-f", tmp, pgdb],
-                               env=self.pg_env(), stdin=subprocess.DEVNULL,
-                               stdout=subprocess.PIPE, stderr=subprocess.PIPE, timeout=3600)
-            if p.returncode != 0:
-                msg = p.stderr.decode("utf-8", "replace").strip().splitlines()
-                raise TdsError("BACKUP DATABASE is terminating abnormally. %s" %
-                               (msg[-1] if msg else "pg_dump exit %d" % p.returncode), 3013)
+            self.pg_tool("pg_dump", ["--no-owner", "--no-privileges", "--schema=dbo",
+                                     "--schema=trk2", "-f", tmp, pgdb], "BACKUP DATABASE")
             os.chmod(tmp, 0o644)
             os.replace(tmp, path)
         finally:

@@ -28,6 +28,7 @@ class Token(object):
 _WORD_START = re.compile(r"[A-Za-z_#\u0080-\uffff]")
 _WORD = re.compile(r"[A-Za-z0-9_#$\u0080-\uffff]*")
 _NUM = re.compile(r"0x[0-9A-Fa-f]*|(\d+\.?\d*|\.\d+)([eE][+-]?\d+)?")
+_PUNCT = {"?": "qmark", "(": "lp", ")": "rp", ",": "comma", ";": "semi"}
 _OPS2 = ("<=", ">=", "<>", "!=", "!<", "!>", "::", "||", "+=", "-=", "*=", "/=")
 
 
@@ -109,20 +110,8 @@ def lex(sql):
             m = _WORD.match(sql, i + 1)
             toks.append(Token("word", sql[i:m.end()]))
             i = m.end()
-        elif c == "?":
-            toks.append(Token("qmark", c))
-            i += 1
-        elif c == "(":
-            toks.append(Token("lp", c))
-            i += 1
-        elif c == ")":
-            toks.append(Token("rp", c))
-            i += 1
-        elif c == ",":
-            toks.append(Token("comma", c))
-            i += 1
-        elif c == ";":
-            toks.append(Token("semi", c))
+        elif c in _PUNCT:
+            toks.append(Token(_PUNCT[c], c))
             i += 1
         else:
             two = sql[i:i + 2]
