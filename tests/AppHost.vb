@@ -9,6 +9,9 @@ Imports Microsoft.VisualBasic.ApplicationServices
 ''' </summary>
 Public Module AppHost
 
+    ''' <summary>The repository's folder, above tests/bin/Debug/net48.</summary>
+    Public ReadOnly RepositoryRoot As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", ".."))
+
     Public Sub StartAs(ByVal part As Assembly, ByVal ParamArray args() As String)
         Dim myProject = part.GetTypes().First(Function(t) t.FullName.EndsWith(".My.MyProject"))
         Dim app = myProject.GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)

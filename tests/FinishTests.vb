@@ -8,7 +8,6 @@ Imports WizardBaseTemplate
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class FinishTests
 
-    Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", ".."))
     Private dir As String
 
     <SetUp>
@@ -18,7 +17,7 @@ Public Class FinishTests
         StartClass.xMsgOk = True
         dir = Path.Combine(Path.GetTempPath(), "FinishTests", TestContext.CurrentContext.Test.Name)
         If Directory.Exists(dir) Then Directory.Delete(dir, True)
-        My.Computer.FileSystem.CopyDirectory(Path.Combine(Root, "stubs", "scada-project"), dir)
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(RepositoryRoot, "stubs", "scada-project"), dir)
         Dim page As New ucStep1(Nothing, Nothing)
         page.TextBox1.Text = Path.Combine(dir, "OeeDemo.movprj")
         Assert.AreEqual(0, page.ExitAction())

@@ -1,4 +1,3 @@
-Imports System.Data.Odbc
 Imports System.Reflection
 Imports Licensing
 Imports SelviVio
@@ -9,16 +8,6 @@ Imports SelviVio
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class LicenceRuntimeTests
-
-    Private Shared Function Sql(ByVal text As String, ByVal ParamArray values() As Object) As Object
-        Using cn As New OdbcConnection(OeeDatabase.OdbcConnection), cmd As New OdbcCommand(text, cn)
-            For Each v In values
-                cmd.Parameters.AddWithValue("?", v)
-            Next
-            cn.Open()
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
 
     Private Shared Sub WaitUntil(ByVal done As Func(Of Boolean))
         Dim limit = Now.AddSeconds(10)
@@ -48,7 +37,7 @@ Public Class LicenceRuntimeTests
 
     <Test>
     Public Sub Check_ReadsLanguageAndCaptions_WritesRuntimeLicence_AndShowsNoMovicon()
-        Sql("update trk2.tRunTime set R = ?, LID = ?", "", 2)
+        OeeDatabase.Sql("update trk2.tRunTime set R = ?, LID = ?", "", 2)
         Dim lic As New cLicenza With {.LanguageID = 0}
         Dim f As fLicenzaRuntime = Nothing
         Try
@@ -60,10 +49,10 @@ Public Class LicenceRuntimeTests
             Assert.IsFalse(f.lblValida.Visible)
             Assert.IsFalse(f.cmdInfo.Enabled)
             Assert.AreEqual("Time left: 120 min.", f.lblDemoTime.Text)
-            Assert.AreEqual(cLicenza.LUNGHEZZA_CHIAVE_LICENZA_DB, CStr(Sql("select R from trk2.tRunTime")).Length)
+            Assert.AreEqual(cLicenza.LUNGHEZZA_CHIAVE_LICENZA_DB, CStr(OeeDatabase.Sql("select R from trk2.tRunTime")).Length)
         Finally
             If f IsNot Nothing Then f.Dispose()
-            Sql("update trk2.tRunTime set LID = ?", 1)
+            OeeDatabase.Sql("update trk2.tRunTime set LID = ?", 1)
             lic.LanguageID = 0
         End Try
     End Sub
@@ -123,7 +112,7 @@ Public Class LicenceRuntimeTests
         End Using
         f.Dispose()
         Assert.AreEqual({"Lunghezza chiave errata|", "Chiave non valida|"}, seen.ToArray())
-        Assert.AreEqual("", Sql("select S from trk2.tRunTime"))
+        Assert.AreEqual("", OeeDatabase.Sql("select S from trk2.tRunTime"))
     End Sub
 
     <Test>
@@ -153,21 +142,21 @@ Public Class LicenceRuntimeTests
         Dim lic As New cLicenza With {.ConnectionString = OeeDatabase.OdbcConnection}
         Dim mess As String = Nothing
         Try
-            Sql("delete from trk2.tRunTime")
+            OeeDatabase.Sql("delete from trk2.tRunTime")
             lic.CheckLicenseAlwaysWrite()
-            Assert.AreEqual(1, Sql("select count(*) from trk2.tRunTime"))
+            Assert.AreEqual(1, OeeDatabase.Sql("select count(*) from trk2.tRunTime"))
             Assert.IsTrue(lic.ScriviLicenzaStatica("first text", "trk2", mess))
-            Assert.AreEqual("first text", Sql("select S from trk2.tRunTime where R <> ?", ""))
+            Assert.AreEqual("first text", OeeDatabase.Sql("select S from trk2.tRunTime where R <> ?", ""))
 
-            Sql("delete from trk2.tRunTime")
+            OeeDatabase.Sql("delete from trk2.tRunTime")
             Assert.IsTrue(lic.ScriviLicenzaStatica("second text", "trk2", mess))
-            Assert.AreEqual("second text", Sql("select S from trk2.tRunTime"))
+            Assert.AreEqual("second text", OeeDatabase.Sql("select S from trk2.tRunTime"))
 
             Assert.IsFalse(lic.ScriviLicenzaStatica("third text", "nosuchschema", mess))
             Assert.IsNotEmpty(mess)
         Finally
-            Sql("delete from trk2.tRunTime")
-            Sql("insert into trk2.tRunTime (S, R, LID) values (?, ?, ?)", "", "", 1)
+            OeeDatabase.Sql("delete from trk2.tRunTime")
+            OeeDatabase.Sql("insert into trk2.tRunTime (S, R, LID) values (?, ?, ?)", "", "", 1)
         End Try
     End Sub
 

@@ -30,6 +30,18 @@ Public Class OeeDatabase
         Drop(Name)
     End Sub
 
+    ''' <summary>Runs one statement with ? parameters on the test database; returns its first value.</summary>
+    Public Shared Function Sql(ByVal text As String, ByVal ParamArray values() As Object) As Object
+        Using cn As New System.Data.Odbc.OdbcConnection(OdbcConnection), cmd As New System.Data.Odbc.OdbcCommand(text, cn)
+            For Each v In values
+                cmd.Parameters.AddWithValue("?", v)
+            Next
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Drops the database when it exists.</summary>
     Public Shared Sub Drop(ByVal database As String)
         Using cn As New SqlConnection(Master), cmd As New SqlCommand("DROP DATABASE " & database, cn)
             cn.Open()

@@ -1,4 +1,3 @@
-Imports System.Data.Odbc
 Imports WizardBaseTemplate
 
 ''' <summary>
@@ -48,12 +47,6 @@ Public Class PageTests
         If host IsNot Nothing Then host.Dispose()
     End Sub
 
-    Private Shared Function Scalar(ByVal sql As String) As Object
-        Using cmd As New OdbcCommand(sql, commonFunc.odbcConn)
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
     Private Shared Function AddRow(ByVal table As DataTable, ByVal ParamArray values() As Object) As DataRow
         Dim row As DataRow = table.NewRow()
         For i As Integer = 0 To values.Length - 1 Step 2
@@ -84,7 +77,7 @@ Public Class PageTests
         Dim boxId As Integer = box("ID")
         box("Descrizione") = "Scatole grandi"
         Click(page.cmdSaveUDM)
-        Assert.AreEqual("Scatole grandi", Scalar("select Descrizione from trk2.tUDM where ID = " & boxId))
+        Assert.AreEqual("Scatole grandi", OeeDatabase.Sql("select Descrizione from trk2.tUDM where ID = ?", boxId))
         Assert.AreEqual(7, units.Rows.Count)
     End Sub
 
@@ -95,7 +88,7 @@ Public Class PageTests
         Dim unitCombo As DataGridViewComboBoxColumn = page.dgMAC.Columns("ID_UDM_Base")
         Dim unitItems As DataTable = unitCombo.DataSource
         Assert.AreEqual(1, unitItems.Select("Codice = 'PZ - " & GetCaption("msgAttivo") & "'").Length)
-        Dim pz As Integer = Scalar("select ID from trk2.tUDM where Codice = 'PZ'")
+        Dim pz As Integer = OeeDatabase.Sql("select ID from trk2.tUDM where Codice = 'PZ'")
 
         AddRow(machines, "Codice", "Press #1", "Descrizione", "Pressa 1", "IDLogicaConteggio", 1, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
         AddRow(machines, "Codice", "Line-2", "Descrizione", "Linea 2", "IDLogicaConteggio", 3, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
@@ -108,7 +101,7 @@ Public Class PageTests
         Dim press = StartClass.macchList.Single(Function(m) m.Nome = "Press #1")
         Assert.AreEqual("Press_1", press.NomeValidato)
         Assert.AreEqual(enLogicaConteggio.lcLordiBuoni, press.LogicaConteggio)
-        Assert.AreEqual(Scalar("select ID from dbo.tPrRisorsa where Codice = 'Press #1'"), press.ID)
+        Assert.AreEqual(OeeDatabase.Sql("select ID from dbo.tPrRisorsa where Codice = 'Press #1'"), press.ID)
         Assert.AreEqual(enLogicaConteggio.lcBuoniScarto, StartClass.macchList.Single(Function(m) m.Nome = "Line-2").LogicaConteggio)
     End Sub
 
@@ -126,13 +119,13 @@ Public Class PageTests
         Assert.AreEqual("R1-2", Trim(copy("Codice")))
         Click(page.cmdSalvaRIC)
         Assert.AreEqual(0, page.ExitAction())
-        Assert.AreEqual(2, Scalar("select count(*) from trk2.tRicette where Descrizione like 'Ricetta 1%'"))
+        Assert.AreEqual(2, OeeDatabase.Sql("select count(*) from trk2.tRicette where Descrizione like 'Ricetta 1%'"))
     End Sub
 
     <Test, Order(7)>
     Public Sub Page7_RecipeLinks_PerMachine_UntilEveryMachineHasOne()
         Dim page = Enter(New ucStep7_REL(AddressOf SetCaption))
-        Dim recipe As Integer = Scalar("select ID from trk2.tRicette where Codice = 'R1'")
+        Dim recipe As Integer = OeeDatabase.Sql("select ID from trk2.tRicette where Codice = 'R1'")
         answers.Messages.Clear()
             For Each machine As DataRowView In page.cmbMacc.Items
                 page.cmbMacc.SelectedItem = machine
@@ -170,7 +163,7 @@ Public Class PageTests
             Assert.AreEqual(GetCaption("msgALMExitErr3"), answers.Messages.Single())
         answers.Messages.Clear() : answers.Answer = DialogResult.Yes
             Assert.AreEqual(0, page.ExitAction())
-        Assert.AreEqual(3, Scalar("select count(*) from trk2.tStatusLogCfg where ID_Resource = " & CInt(page.cmbAllarmiMacc.SelectedValue)))
+        Assert.AreEqual(3, OeeDatabase.Sql("select count(*) from trk2.tStatusLogCfg where ID_Resource = ?", CInt(page.cmbAllarmiMacc.SelectedValue)))
     End Sub
 
     <Test, Order(9)>
@@ -181,12 +174,7 @@ Public Class PageTests
         Dim shifts As DataTable = page.dgTurni.DataSource
         Dim turni = CType(GetType(ucStep9_TURNI).GetField("_TURNI", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(page), cTurni)
 
-        Dim template As New DataTable
-        template.Columns.Add("Turno", GetType(String))
-        template.Columns.Add("Inizio", GetType(Date))
-        template.Columns.Add("Fine", GetType(Date))
-        template.Rows.Add("1", Date.Parse("06:00"), Date.Parse("06:00"))
-        turni.CreaTurni(template)
+        turni.CreaTurni(ShiftTests.Template({"1", "06:00", "06:00"}))
         Dim day As DataRow = shifts.Rows(0)
         Assert.AreEqual(1440, day("DurationMin"))
         Assert.AreEqual(True, day("EndsNextDay"))
@@ -198,13 +186,13 @@ Public Class PageTests
 
         turni.CopiaSuMacchina(machines(1))
         Assert.AreEqual(0, page.ExitAction())
-        Assert.AreEqual(7, Scalar("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = " & machines(1)))
+        Assert.AreEqual(7, OeeDatabase.Sql("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = ?", machines(1)))
     End Sub
 
     <Test, Order(10)>
     Public Sub Page10_IO_RequiredFieldsFollowCountingLogic_AndExitNamesTheMachine()
         Dim project = Path.Combine(Path.GetTempPath(), "PageTests")
-        My.Computer.FileSystem.CopyDirectory(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "..", "stubs", "scada-project"), project, True)
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(RepositoryRoot, "stubs", "scada-project"), project, True)
         StartClass.projectSettings.ProjectFileInfoObj = New FileInfo(Path.Combine(project, "OeeDemo.movprj"))
         StartClass.projectSettings.ProjectName = "OeeDemo"
         StartClass.tagList = New List(Of String) From {"", "Press1_PiecesTotal", "Press1_PiecesGood"}

@@ -6,7 +6,7 @@ Imports WizardBaseTemplate
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ShiftTests
 
-    Private Shared Function Template(ByVal ParamArray shifts()() As String) As DataTable
+    Friend Shared Function Template(ByVal ParamArray shifts()() As String) As DataTable
         Dim tab As New DataTable
         tab.Columns.Add("Turno", GetType(String))
         tab.Columns.Add("Inizio", GetType(Date))

@@ -3,12 +3,11 @@ Imports WizardBaseTemplate
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class WizardStartTests
 
-    Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", ".."))
 
     <Test>
     Public Sub Step1_AcceptsProjectFile_AndRefusesMissingOrForeignFile()
         Dim page As New ucStep1(Nothing, Nothing)
-        Dim prj = Path.Combine(Root, "stubs", "scada-project", "OeeDemo.movprj")
+        Dim prj = Path.Combine(RepositoryRoot, "stubs", "scada-project", "OeeDemo.movprj")
 
         page.TextBox1.Text = prj
         Assert.AreEqual(0, page.ExitAction())
@@ -16,9 +15,9 @@ Public Class WizardStartTests
         Assert.AreEqual(prj, StartClass.projectSettings.ProjectFileInfoObj.FullName)
 
         Using answers As New Dialogs()
-            page.TextBox1.Text = Path.Combine(Root, "no-such-project.movprj")
+            page.TextBox1.Text = Path.Combine(RepositoryRoot, "no-such-project.movprj")
             Assert.AreEqual(1, page.ExitAction())
-            page.TextBox1.Text = Path.Combine(Root, "tests", "Tests.vbproj")
+            page.TextBox1.Text = Path.Combine(RepositoryRoot, "tests", "Tests.vbproj")
             Assert.AreEqual(1, page.ExitAction())
             Assert.AreEqual({StartClass.c_progettoInesistente, StartClass.c_progettoCriptato}, answers.Messages.ToArray())
         End Using
