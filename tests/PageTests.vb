@@ -32,8 +32,14 @@ Public Class PageTests
     End Function
 
     <SetUp>
-    Public Sub Answer()
+    Public Sub StartAnswering()
         answers = New Dialogs()
+    End Sub
+
+    ''' <summary>The next message boxes are answered with answer; their texts are recorded anew.</summary>
+    Private Sub AnswerWith(ByVal answer As DialogResult)
+        answers.Messages.Clear()
+        answers.Answer = answer
     End Sub
 
     ''' <summary>Clicks a button of the page (the page is not on screen).</summary>
@@ -67,9 +73,9 @@ Public Class PageTests
         AddRow(units, "Codice", "CT", "Descrizione", "Cartoni")
         Assert.Throws(Of ConstraintException)(Sub() AddRow(units, "Codice", "BOX", "Descrizione", "Altro"))
         Assert.Throws(Of NoNullAllowedException)(Sub() AddRow(units, "Codice", "XX"))
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(2, page.ExitAction())
-            Assert.AreEqual({GetCaption("msgUDMExitErr2")}, answers.Messages.ToArray())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(2, page.ExitAction())
+        Assert.AreEqual({GetCaption("msgUDMExitErr2")}, answers.Messages.ToArray())
 
         Click(page.cmdSaveUDM)
         Assert.AreEqual(0, page.ExitAction())
@@ -92,9 +98,9 @@ Public Class PageTests
 
         AddRow(machines, "Codice", "Press #1", "Descrizione", "Pressa 1", "IDLogicaConteggio", 1, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
         AddRow(machines, "Codice", "Line-2", "Descrizione", "Linea 2", "IDLogicaConteggio", 3, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(2, page.ExitAction())
-            Assert.AreEqual({GetCaption("msgMACExitErr2")}, answers.Messages.ToArray())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(2, page.ExitAction())
+        Assert.AreEqual({GetCaption("msgMACExitErr2")}, answers.Messages.ToArray())
         Click(page.cmdSalvaMAC)
         Assert.AreEqual(0, page.ExitAction())
 
@@ -126,15 +132,15 @@ Public Class PageTests
     Public Sub Page7_RecipeLinks_PerMachine_UntilEveryMachineHasOne()
         Dim page = Enter(New ucStep7_REL(AddressOf SetCaption))
         Dim recipe As Integer = OeeDatabase.Sql("select ID from trk2.tRicette where Codice = 'R1'")
-        answers.Messages.Clear()
-            For Each machine As DataRowView In page.cmbMacc.Items
-                page.cmbMacc.SelectedItem = machine
-                Dim links As DataTable = page.dgRelMac.DataSource
-                AddRow(links, "IDRicetta", recipe, "CodiceRicetta", "R1", "IdealRunRate", 60)
-                Assert.AreEqual(2, page.ExitAction())
-                Click(page.cmdSalvaRel)
-                If machine Is page.cmbMacc.Items(0) Then Assert.AreEqual(3, page.ExitAction())
-            Next
+        AnswerWith(DialogResult.OK)
+        For Each machine As DataRowView In page.cmbMacc.Items
+            page.cmbMacc.SelectedItem = machine
+            Dim links As DataTable = page.dgRelMac.DataSource
+            AddRow(links, "IDRicetta", recipe, "CodiceRicetta", "R1", "IdealRunRate", 60)
+            Assert.AreEqual(2, page.ExitAction())
+            Click(page.cmdSalvaRel)
+            If machine Is page.cmbMacc.Items(0) Then Assert.AreEqual(3, page.ExitAction())
+        Next
         Assert.AreEqual({"msgRELExitErr2", "msgRELExitErr3", "msgRELExitErr2"}.Select(Function(k) GetCaption(k)).ToArray(), answers.Messages.ToArray())
         Assert.AreEqual(0, page.ExitAction())
     End Sub
@@ -142,8 +148,8 @@ Public Class PageTests
     <Test, Order(8)>
     Public Sub Page8_Alarms_DuplicateNumbering_AndExitQuestions()
         Dim page = Enter(New ucStep8_ALM(AddressOf SetCaption))
-        answers.Messages.Clear() : answers.Answer = DialogResult.No
-            Assert.AreEqual(1, page.ExitAction())
+        AnswerWith(DialogResult.No)
+        Assert.AreEqual(1, page.ExitAction())
         page.cmbAllarmiMacc.SelectedIndex = 0
         Dim alarms As DataTable = page.dgAllarmi.DataSource
         AddRow(alarms, "ID_Resource_Alarm", 0, "Descrizione", "Pump", "ValoreAllarme", CByte(1))
@@ -155,14 +161,14 @@ Public Class PageTests
         Assert.AreEqual("Pump-2-2", copy("Descrizione"))
         Assert.AreEqual(2, copy("ID_Resource_Alarm"))
 
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(2, page.ExitAction())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(2, page.ExitAction())
         Click(page.cmdSalvaAllarmi)
-        answers.Messages.Clear() : answers.Answer = DialogResult.No
-            Assert.AreEqual(3, page.ExitAction())
-            Assert.AreEqual(GetCaption("msgALMExitErr3"), answers.Messages.Single())
-        answers.Messages.Clear() : answers.Answer = DialogResult.Yes
-            Assert.AreEqual(0, page.ExitAction())
+        AnswerWith(DialogResult.No)
+        Assert.AreEqual(3, page.ExitAction())
+        Assert.AreEqual(GetCaption("msgALMExitErr3"), answers.Messages.Single())
+        AnswerWith(DialogResult.Yes)
+        Assert.AreEqual(0, page.ExitAction())
         Assert.AreEqual(3, OeeDatabase.Sql("select count(*) from trk2.tStatusLogCfg where ID_Resource = ?", CInt(page.cmbAllarmiMacc.SelectedValue)))
     End Sub
 
@@ -178,11 +184,11 @@ Public Class PageTests
         Dim day As DataRow = shifts.Rows(0)
         Assert.AreEqual(1440, day("DurationMin"))
         Assert.AreEqual(True, day("EndsNextDay"))
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(2, page.ExitAction())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(2, page.ExitAction())
         Click(page.cmdSalvaTurni)
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(3, page.ExitAction())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(3, page.ExitAction())
 
         turni.CopiaSuMacchina(machines(1))
         Assert.AreEqual(0, page.ExitAction())
@@ -206,9 +212,9 @@ Public Class PageTests
             Assert.AreEqual(If(logic = enLogicaConteggio.lcLordiBuoni, {"PzOK", "PzTot"}, {"PzOK", "PzSC"}), required)
         Next
 
-        answers.Messages.Clear() : answers.Answer = DialogResult.OK
-            Assert.AreEqual(2, page.ExitAction())
-            StringAssert.EndsWith(CStr(CType(page.cmbIOMacc.Items(0), DataRowView)("Descrizione")), answers.Messages.Single())
+        AnswerWith(DialogResult.OK)
+        Assert.AreEqual(2, page.ExitAction())
+        StringAssert.EndsWith(CStr(CType(page.cmbIOMacc.Items(0), DataRowView)("Descrizione")), answers.Messages.Single())
         For i As Integer = 0 To page.cmbIOMacc.Items.Count - 1
             For Each row As DataRow In StartClass.IOTable(i).Select("Obbligatorio = 1")
                 row("TagMovicon") = "Press1_PiecesTotal"
