@@ -50,13 +50,12 @@ Public Class dlgCreazioneTurni
 
             .DataSource = tab
             .Columns.Item("Turno").ReadOnly = True
-            ' The grid finds column names without regard to case, so "fine" finds "Fine".
-            .Columns.Item("fine").Visible = False
+            .Columns.Item("Fine").Visible = False
             .Columns.Item("Inizio").DefaultCellStyle.Format = "HH:mm"
             .Columns.Item("Turno").Width = 100
             .Columns.Item("Inizio").Width = 120
             .Columns.Item("Turno").SortMode = DataGridViewColumnSortMode.NotSortable
-            .Columns.Item("fine").SortMode = DataGridViewColumnSortMode.NotSortable
+            .Columns.Item("Fine").SortMode = DataGridViewColumnSortMode.NotSortable
             .Columns.Item("Inizio").SortMode = DataGridViewColumnSortMode.NotSortable
             .Refresh()
         End With
@@ -67,7 +66,8 @@ Public Class dlgCreazioneTurni
 
     Private Sub dgNumTurni_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgNumTurni.CellValidated
         ' Column 1 is "Inizio" because of the order the columns are added in RiempiGrid. Column 2,
-        ' used below, is the hidden "Fine".
+        ' used below, is the hidden "Fine". Mono raises CellValidated before it stores the typed
+        ' start, so the start is parsed from the typed text.
         If e.ColumnIndex = 1 Then
             Dim celPrec As DataGridViewCell
             Dim cel As DataGridViewCell
@@ -76,13 +76,13 @@ Public Class dlgCreazioneTurni
                 ' starts 06:00 and 14:00 give shift 1 the end 14:00.
                 celPrec = dgNumTurni.Rows(e.RowIndex - 1).Cells(e.ColumnIndex + 1)
                 cel = dgNumTurni.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                celPrec.Value = cel.Value
+                celPrec.Value = cel.ParseFormattedValue(cel.EditedFormattedValue, cel.InheritedStyle, Nothing, Nothing)
             Else
                 ' The first shift's start closes the last shift. With one row, the row gets its
                 ' own start as its end.
                 celPrec = dgNumTurni.Rows(dgNumTurni.Rows.Count - 1).Cells(e.ColumnIndex + 1)
                 cel = dgNumTurni.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                celPrec.Value = cel.Value
+                celPrec.Value = cel.ParseFormattedValue(cel.EditedFormattedValue, cel.InheritedStyle, Nothing, Nothing)
             End If
         End If
     End Sub
@@ -92,9 +92,11 @@ Public Class dlgCreazioneTurni
         If e.ColumnIndex = 1 Then
             Dim Cella As DataGridViewCell
             Dim orarioP As Date
+            ' The typed text: Mono hands the parsed Date as e.FormattedValue, .NET the text.
+            Dim testoOrario As Object = dgNumTurni.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue
             ' An empty cell passes without a message. The row is simply left without a start.
-            If e.FormattedValue <> "" Then
-                If Not IsDate(e.FormattedValue) Then
+            If testoOrario <> "" Then
+                If Not IsDate(testoOrario) Then
                     MsgBox(GetCaption("msgCreaTurniFormato"))
                     e.Cancel = True
                 Else
@@ -105,12 +107,12 @@ Public Class dlgCreazioneTurni
                         If Cella.FormattedValue = "" Then
                             MsgBox(GetCaption("msgCreaTurniOrdine1"))
                             e.Cancel = True
-                        ElseIf Not IsDate(e.FormattedValue) Then
+                        ElseIf Not IsDate(testoOrario) Then
                             MsgBox(GetCaption("msgCreaTurniFormato"))
                             e.Cancel = True
                         Else
                             Dim orarioAnte As DateTime = Cella.FormattedValue
-                            orarioP = e.FormattedValue
+                            orarioP = testoOrario
                             ' Start times must rise strictly, so a start equal to the previous one
                             ' is rejected.
                             If orarioP <= orarioAnte Then
@@ -131,6 +133,11 @@ Public Class dlgCreazioneTurni
             End If
         End If
 
+    End Sub
+
+    Private Sub dgNumTurni_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgNumTurni.DataError
+        ' Mono parses the typed start before CellValidating and reports a text that is no time here.
+        MsgBox(GetCaption("msgCreaTurniFormato"))
     End Sub
 
     Private Sub dlgCreazioneTurni_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
