@@ -22,11 +22,6 @@ Public Class PageTests
         page.Dock = DockStyle.Fill
         host.Controls.Add(page)
         host.BindingContext = New BindingContext()
-        ' Rows are added to the grids' tables here, not typed into the grids' new-row line, which
-        ' Mono's DataGridView commits on its own (see README).
-        For Each grid In page.Controls.OfType(Of DataGridView)()
-            grid.AllowUserToAddRows = False
-        Next
         Assert.AreEqual(0, page.EnterAction())
         Return page
     End Function
@@ -85,6 +80,7 @@ Public Class PageTests
         Click(page.cmdSaveUDM)
         Assert.AreEqual("Scatole grandi", OeeDatabase.Sql("select Descrizione from trk2.tUDM where ID = ?", boxId))
         Assert.AreEqual(7, units.Rows.Count)
+        Assert.AreEqual(units.Rows.Count, page.dgUDM.Rows.Count)
     End Sub
 
     <Test, Order(5)>
@@ -191,8 +187,60 @@ Public Class PageTests
         Assert.AreEqual(3, page.ExitAction())
 
         turni.CopiaSuMacchina(machines(1))
+        page.cmbTurniMacc.SelectedIndex = 1
+        Assert.AreEqual(7, page.dgTurni.Rows.Count)
         Assert.AreEqual(0, page.ExitAction())
         Assert.AreEqual(7, OeeDatabase.Sql("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = ?", machines(1)))
+    End Sub
+
+    <Test, Order(9)>
+    Public Sub Page9_GuidedCreation_StartsTypedIntoTheDialog_FillTheWeek()
+        Dim page = Enter(New ucStep9_TURNI(AddressOf SetCaption))
+        page.cmbTurniMacc.SelectedIndex = 0
+        Dim shifts As DataTable = page.dgTurni.DataSource
+        Dim fineHidden, okBeforeLast, okAfterLast As Boolean
+        Dim template As DataTable = Nothing
+        Dim typed As New List(Of String)
+        AnswerWith(DialogResult.Yes)
+        Using driver As New Timer With {.Interval = 100}
+            AddHandler driver.Tick, Sub()
+                                        Dim dlg = Application.OpenForms.OfType(Of dlgCreazioneTurni)().FirstOrDefault()
+                                        If dlg Is Nothing OrElse Not dlg.Visible Then Return
+                                        driver.Stop()
+                                        dlg.cmbNumTurni.SelectedIndex = 1
+                                        Dim grid = dlg.dgNumTurni
+                                        fineHidden = Not grid.Columns("Fine").Visible
+                                        TypeInto(grid, 0, "06:00")
+                                        okBeforeLast = dlg.OK_Button.Enabled
+                                        For Each start In {"abc", "05:00", "14:00"}
+                                            TypeInto(grid, 1, start)
+                                            typed.Add(start & ":" & String.Join("", answers.Messages))
+                                            answers.Messages.Clear()
+                                        Next
+                                        okAfterLast = dlg.OK_Button.Enabled
+                                        template = dlg.TabellaBase
+                                        dlg.OK_Button.PerformClick()
+                                    End Sub
+            driver.Start()
+            Click(page.cmdCreaTurni)
+        End Using
+        Assert.IsTrue(fineHidden)
+        Assert.AreEqual({"abc:" & GetCaption("msgCreaTurniFormato"), "05:00:" & GetCaption("msgCreaTurniOrdine2"), "14:00:"}, typed.ToArray())
+        Assert.IsFalse(okBeforeLast)
+        Assert.IsTrue(okAfterLast)
+        Assert.AreEqual({"14:00", "06:00"}, template.Rows.Cast(Of DataRow).Select(Function(r) CDate(r("Fine")).ToString("HH:mm")).ToArray())
+        Dim week = shifts.Select()
+        Assert.AreEqual({480, 960}, week.Select(Function(r) CInt(r("DurationMin"))).Distinct().OrderBy(Function(m) m).ToArray())
+        Assert.AreEqual(14, week.Length)
+        Assert.AreEqual(week.Length, page.dgTurni.Rows.Count)
+    End Sub
+
+    ''' <summary>Types a start time into a row's Inizio cell of the guided shift grid and moves on, as Tab does.</summary>
+    Private Shared Sub TypeInto(ByVal grid As DataGridView, ByVal row As Integer, ByVal start As String)
+        grid.CurrentCell = grid.Rows(row).Cells("Inizio")
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = start
+        grid.CurrentCell = grid.Rows(row).Cells("Turno")
     End Sub
 
     <Test, Order(10)>

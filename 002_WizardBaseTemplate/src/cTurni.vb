@@ -20,6 +20,8 @@ Public Class cTurni
                 sqladap = Nothing
             End If
         End If
+        ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
+        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
         If IsNothing(sqladap) Then
             tTurni = ReadTable(IDMacchina)
             DG.DataSource = tTurni

@@ -12,6 +12,8 @@ Public Class cUDM
     ''' </summary>
     Public Sub PopulateGrid(ByVal DG As DataGridView)
         ' Fill the DataTable.
+        ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
+        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
         If IsNothing(odbcadap) Then
             tUDM = ReadTable()
             DG.DataSource = tUDM
