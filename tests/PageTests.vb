@@ -48,6 +48,11 @@ Public Class PageTests
         If host IsNot Nothing Then host.Dispose()
     End Sub
 
+    ''' <summary>The names of the columns a grid shows, in display order.</summary>
+    Private Shared Function VisibleColumns(ByVal grid As DataGridView) As String()
+        Return grid.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.Name).ToArray()
+    End Function
+
     Private Shared Function AddRow(ByVal table As DataTable, ByVal ParamArray values() As Object) As DataRow
         Dim row As DataRow = table.NewRow()
         For i As Integer = 0 To values.Length - 1 Step 2
@@ -146,7 +151,9 @@ Public Class PageTests
         Dim page = Enter(New ucStep8_ALM(AddressOf SetCaption))
         AnswerWith(DialogResult.No)
         Assert.AreEqual(1, page.ExitAction())
+        page.cmbAllarmiMacc.SelectedIndex = 1
         page.cmbAllarmiMacc.SelectedIndex = 0
+        Assert.AreEqual({"ID_Resource_Alarm", "Descrizione", "ValoreAllarme", "IDGruppoAllarme"}, VisibleColumns(page.dgAllarmi))
         Dim alarms As DataTable = page.dgAllarmi.DataSource
         AddRow(alarms, "ID_Resource_Alarm", 0, "Descrizione", "Pump", "ValoreAllarme", CByte(1))
         AddRow(alarms, "ID_Resource_Alarm", 1, "Descrizione", "Pump-2", "ValoreAllarme", CByte(1))
@@ -253,6 +260,7 @@ Public Class PageTests
         Dim page = Enter(New ucStep10_IO(AddressOf SetCaption))
         For i As Integer = 0 To page.cmbIOMacc.Items.Count - 1
             page.cmbIOMacc.SelectedIndex = i
+            Assert.AreEqual({"NomeCampoVisualizzato", "Obbligatorio", "TagMovicon"}, VisibleColumns(page.dgIO))
             Dim machine As DataRowView = page.cmbIOMacc.Items(i)
             Dim logic = StartClass.macchList.Single(Function(m) m.ID = CInt(machine("ID"))).LogicaConteggio
             Dim fields As DataTable = page.dgIO.DataSource

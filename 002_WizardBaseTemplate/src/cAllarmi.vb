@@ -18,6 +18,9 @@ Public Class cAllarmi
 
             ' Unbind first so the grid never points at a disposed table.
             DG.DataSource = Nothing
+            ' Mono would put the kept combo columns first on the new binding: the binding builds
+            ' them all again in the SELECT's order, as on the first call.
+            DG.Columns.Clear()
 
             If Not IsNothing(tAllarmi) Then
                 tAllarmi.Dispose()

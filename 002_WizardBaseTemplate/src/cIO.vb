@@ -19,6 +19,9 @@ Public Class cIO
         If (IDMacchina <> IDMac) Or ForceDataSource Then
             IDMac = IDMacchina
             MacIdx = Index
+            ' Mono would put the kept combo column first on the new binding: the binding builds
+            ' them all again in the SELECT's order, as on the first call.
+            DG.Columns.Clear()
             DG.DataSource = tIO(Index)
         End If
 
