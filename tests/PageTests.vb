@@ -200,7 +200,7 @@ Public Class PageTests
         Assert.AreEqual(7, OeeDatabase.Sql("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = ?", machines(1)))
     End Sub
 
-    <Test, Order(9)>
+    <Test, Order(10)>
     Public Sub Page9_GuidedCreation_StartsTypedIntoTheDialog_FillTheWeek()
         Dim page = Enter(New ucStep9_TURNI(AddressOf SetCaption))
         page.cmbTurniMacc.SelectedIndex = 0
@@ -250,7 +250,7 @@ Public Class PageTests
         grid.CurrentCell = grid.Rows(row).Cells("Turno")
     End Sub
 
-    <Test, Order(10)>
+    <Test, Order(11)>
     Public Sub Page10_IO_RequiredFieldsFollowCountingLogic_AndExitNamesTheMachine()
         Dim project = Path.Combine(Path.GetTempPath(), "PageTests")
         My.Computer.FileSystem.CopyDirectory(Path.Combine(RepositoryRoot, "stubs", "scada-project"), project, True)

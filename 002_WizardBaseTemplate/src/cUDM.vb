@@ -11,9 +11,9 @@ Public Class cUDM
     ''' DataTable, so the grid stays bound to it.
     ''' </summary>
     Public Sub PopulateGrid(ByVal DG As DataGridView)
-        ' Fill the DataTable.
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
         DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        ' Fill the DataTable.
         If IsNothing(odbcadap) Then
             tUDM = ReadTable()
             DG.DataSource = tUDM
