@@ -110,14 +110,32 @@ Public Class PageTests
         Assert.AreEqual(enLogicaConteggio.lcLordiBuoni, press.LogicaConteggio)
         Assert.AreEqual(OeeDatabase.Sql("select ID from dbo.tPrRisorsa where Codice = 'Press #1'"), press.ID)
         Assert.AreEqual(enLogicaConteggio.lcBuoniScarto, StartClass.macchList.Single(Function(m) m.Nome = "Line-2").LogicaConteggio)
+
+        ' Through the grid, on the first row: an emptied description is refused and not saved; the
+        ' next edit counts as unsaved and is saved.
+        Assert.AreEqual("Line-2", Trim(machines.Rows(0)("Codice")))
+        AnswerWith(DialogResult.OK)
+        TypeInto(page.dgMAC, 0, "Descrizione", "", "Codice")
+        Assert.AreEqual({GetCaption("msgErrCampiVuoti")}, answers.Messages.ToArray())
+        Click(page.cmdSalvaMAC)
+        Assert.AreEqual("Linea 2", OeeDatabase.Sql("select Descrizione from dbo.tPrRisorsa where Codice = 'Line-2'"))
+        TypeInto(page.dgMAC, 0, "Descrizione", "Linea due", "Codice")
+        Assert.AreEqual(2, page.ExitAction())
+        Click(page.cmdSalvaMAC)
+        Assert.AreEqual("Linea due", OeeDatabase.Sql("select Descrizione from dbo.tPrRisorsa where Codice = 'Line-2'"))
+        TypeInto(page.dgMAC, 1, "Descrizione", "Pressa 1", "Codice")
+        Assert.AreEqual(0, page.ExitAction())
     End Sub
 
     <Test, Order(6)>
     Public Sub Page6_Recipes_SaveAndCopy()
         Dim page = Enter(New ucStep6_RIC(AddressOf SetCaption))
         Dim recipes As DataTable = page.dgRicette.DataSource
-        AddRow(recipes, "Codice", "R1", "Descrizione", "Ricetta 1", "fattoreMoltIn", 1, "fattoreMoltOut", 1)
+        AddRow(recipes, "Codice", "R1", "Descrizione", "Ricetta", "fattoreMoltIn", 1, "fattoreMoltOut", 1)
         Click(page.cmdSalvaRIC)
+        TypeInto(page.dgRicette, 0, "Descrizione", "Ricetta 1", "Codice")
+        Click(page.cmdSalvaRIC)
+        Assert.AreEqual("Ricetta 1", OeeDatabase.Sql("select Descrizione from trk2.tRicette where Codice = 'R1'"))
 
         page.dgRicette.ClearSelection()
         page.dgRicette.Rows(recipes.Rows.IndexOf(recipes.Select("Codice = 'R1'")(0))).Selected = True
@@ -157,6 +175,21 @@ Public Class PageTests
         Dim alarms As DataTable = page.dgAllarmi.DataSource
         AddRow(alarms, "ID_Resource_Alarm", 0, "Descrizione", "Pump", "ValoreAllarme", CByte(1))
         AddRow(alarms, "ID_Resource_Alarm", 1, "Descrizione", "Pump-2", "ValoreAllarme", CByte(1))
+        Click(page.cmdSalvaAllarmi)
+
+        ' The combo cells show their items' texts; a group chosen in the editing combo is saved.
+        Dim pump As DataGridViewRow = page.dgAllarmi.Rows(0)
+        Assert.AreEqual(GetCaption("msgAllarme") & " 1", pump.Cells("ID_Resource_Alarm").FormattedValue)
+        Assert.AreEqual("Guasti", pump.Cells("IDGruppoAllarme").FormattedValue)
+        page.dgAllarmi.CurrentCell = pump.Cells("IDGruppoAllarme")
+        page.dgAllarmi.BeginEdit(True)
+        Dim groups As ComboBox = page.dgAllarmi.EditingControl
+        Assert.AreEqual("Guasti", groups.Text)
+        groups.SelectedIndex = groups.FindStringExact("Mancanza materiale")
+        page.dgAllarmi.CurrentCell = pump.Cells("ID_Resource_Alarm")
+        Click(page.cmdSalvaAllarmi)
+        Assert.AreEqual(3, OeeDatabase.Sql("select IDGruppoAllarme from trk2.tStatusLogCfg where Descrizione = 'Pump'"))
+
         page.dgAllarmi.ClearSelection()
         page.dgAllarmi.Rows(0).Selected = True
         Click(page.cmdDuplicaAllarme)
@@ -196,8 +229,23 @@ Public Class PageTests
         turni.CopiaSuMacchina(machines(1))
         page.cmbTurniMacc.SelectedIndex = 1
         Assert.AreEqual(7, page.dgTurni.Rows.Count)
+        ' A click on a cell after choosing the machine changes nothing.
+        page.dgTurni.CurrentCell = page.dgTurni.Rows(1).Cells("OraFine")
         Assert.AreEqual(0, page.ExitAction())
         Assert.AreEqual(7, OeeDatabase.Sql("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = ?", machines(1)))
+
+        ' Through the grid: a text that is no time gets the page's message; a start of 07:00 with the
+        ' end 06:00 makes a shift of 23 hours to the next day, and is saved.
+        AnswerWith(DialogResult.OK)
+        TypeInto(page.dgTurni, 0, "OraInizio", "abc", "OraFine")
+        Assert.AreEqual({GetCaption("msgFormatoOra")}, answers.Messages.ToArray())
+        TypeInto(page.dgTurni, 0, "OraInizio", "07:00", "OraFine")
+        Dim monday As DataRow = CType(page.dgTurni.DataSource, DataTable).Rows(0)
+        Assert.AreEqual({7, 0, 1380}, {CInt(monday("HHStart")), CInt(monday("MMStart")), CInt(monday("DurationMin"))})
+        Assert.AreEqual(True, monday("EndsNextDay"))
+        Dim id As Integer = monday("ID")
+        Click(page.cmdSalvaTurni)
+        Assert.AreEqual(7, OeeDatabase.Sql("select HHStart from trk2.tTrkShift where ID = ?", id))
     End Sub
 
     <Test, Order(10)>
@@ -217,10 +265,10 @@ Public Class PageTests
                                         dlg.cmbNumTurni.SelectedIndex = 1
                                         Dim grid = dlg.dgNumTurni
                                         fineHidden = Not grid.Columns("Fine").Visible
-                                        TypeInto(grid, 0, "06:00")
+                                        TypeInto(grid, 0, "Inizio", "06:00", "Turno")
                                         okBeforeLast = dlg.OK_Button.Enabled
                                         For Each start In {"abc", "05:00", "14:00"}
-                                            TypeInto(grid, 1, start)
+                                            TypeInto(grid, 1, "Inizio", start, "Turno")
                                             typed.Add(start & ":" & String.Join("", answers.Messages))
                                             answers.Messages.Clear()
                                         Next
@@ -242,12 +290,12 @@ Public Class PageTests
         Assert.AreEqual(week.Length, page.dgTurni.Rows.Count)
     End Sub
 
-    ''' <summary>Types a start time into a row's Inizio cell of the guided shift grid and moves on, as Tab does.</summary>
-    Private Shared Sub TypeInto(ByVal grid As DataGridView, ByVal row As Integer, ByVal start As String)
-        grid.CurrentCell = grid.Rows(row).Cells("Inizio")
+    ''' <summary>Types text into a cell of a grid and moves on to the row's cell leaveTo, as Tab does.</summary>
+    Private Shared Sub TypeInto(ByVal grid As DataGridView, ByVal row As Integer, ByVal column As String, ByVal text As String, ByVal leaveTo As String)
+        grid.CurrentCell = grid.Rows(row).Cells(column)
         grid.BeginEdit(True)
-        grid.EditingControl.Text = start
-        grid.CurrentCell = grid.Rows(row).Cells("Turno")
+        grid.EditingControl.Text = text
+        grid.CurrentCell = grid.Rows(row).Cells(leaveTo)
     End Sub
 
     <Test, Order(11)>
@@ -267,6 +315,16 @@ Public Class PageTests
             Dim required = fields.Select("Obbligatorio = 1").Select(Function(r) CStr(r("NomeCampo"))).OrderBy(Function(n) n).ToArray()
             Assert.AreEqual(If(logic = enLogicaConteggio.lcLordiBuoni, {"PzOK", "PzTot"}, {"PzOK", "PzSC"}), required)
         Next
+
+        ' A tag cell's editing combo starts on the cell's own tag: passing through a cell keeps it.
+        Dim grid As DataGridView = page.dgIO
+        grid.CurrentCell = grid.Rows(0).Cells("TagMovicon")
+        grid.BeginEdit(True)
+        CType(grid.EditingControl, ComboBox).SelectedIndex = 1
+        grid.CurrentCell = grid.Rows(1).Cells("TagMovicon")
+        grid.CurrentCell = grid.Rows(1).Cells("NomeCampoVisualizzato")
+        Dim shown As DataTable = grid.DataSource
+        Assert.AreEqual({"Press1_PiecesTotal", ""}, {shown.Rows(0)("TagMovicon").ToString(), shown.Rows(1)("TagMovicon").ToString()})
 
         AnswerWith(DialogResult.OK)
         Assert.AreEqual(2, page.ExitAction())

@@ -41,6 +41,7 @@ Public Class cAllarmi
         ' it cannot serve another machine.
         If IsNothing(sqladap) Then
             tAllarmi = ReadTable()
+            TakeGridEditsAsOnNet(tAllarmi)
             DG.DataSource = tAllarmi
         Else
             tAllarmi.Rows.Clear()

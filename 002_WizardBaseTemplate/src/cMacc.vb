@@ -24,6 +24,7 @@ Public Class cMACC
             ' The first call builds the adapter and binds the grid. Later calls refill the same
             ' table, so the grid keeps its binding.
             tMACC = ReadTable()
+            TakeGridEditsAsOnNet(tMACC)
             DG.DataSource = tMACC
         Else
             ' The table has no primary key, so Fill would append the rows again beside the old

@@ -11,6 +11,9 @@ Public Class cRelMac
         If IDMacchina <> IDMac Then
             IDMac = IDMacchina
             DG.DataSource = Nothing
+            ' Mono would put the kept combo column first on the new binding: the binding builds them
+            ' all again in the SELECT's order, as on the first call.
+            DG.Columns.Clear()
             If Not IsNothing(tRel) Then
                 tRel.Dispose()
                 tRel = Nothing
@@ -24,6 +27,7 @@ Public Class cRelMac
         DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
         If IsNothing(sqladap) Then
             tRel = ReadTable()
+            TakeGridEditsAsOnNet(tRel)
             DG.DataSource = tRel
         Else
             tRel.Rows.Clear()

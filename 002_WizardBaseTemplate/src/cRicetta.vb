@@ -11,6 +11,7 @@ Public Class cRicetta
         ' Later calls refill the same table so the grid binding stays valid.
         If IsNothing(sqladap) Then
             tRicetta = ReadTable()
+            TakeGridEditsAsOnNet(tRicetta)
             DG.DataSource = tRicetta
         Else
             tRicetta.Rows.Clear()

@@ -11,6 +11,9 @@ Public Class cTurni
         If IDMacchina <> IDMac Then
             IDMac = IDMacchina
             DG.DataSource = Nothing
+            ' Mono would put the kept combo column first on the new binding: the binding builds them
+            ' all again in the SELECT's order, as on the first call.
+            DG.Columns.Clear()
             If Not IsNothing(tTurni) Then
                 tTurni.Dispose()
                 tTurni = Nothing
@@ -24,6 +27,7 @@ Public Class cTurni
         DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
         If IsNothing(sqladap) Then
             tTurni = ReadTable(IDMacchina)
+            TakeGridEditsAsOnNet(tTurni)
             DG.DataSource = tTurni
         Else
             tTurni.Rows.Clear()

@@ -16,6 +16,7 @@ Public Class cUDM
         ' Fill the DataTable.
         If IsNothing(odbcadap) Then
             tUDM = ReadTable()
+            TakeGridEditsAsOnNet(tUDM)
             DG.DataSource = tUDM
         Else
             ' Fill appends rows, so the old rows are cleared first to avoid duplicates.

@@ -29,6 +29,7 @@ Module commonFunc
         Next
 
         With lcol
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
             .DataSource = tmpDT
             .Name = columnName
             .HeaderText = columnName
@@ -79,6 +80,7 @@ Module commonFunc
             command.Dispose()
 
             With lcol
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
                 .DataSource = ds.Tables(0)
                 .Name = columnName
                 .HeaderText = columnName
@@ -133,6 +135,7 @@ Module commonFunc
             allarmiDT.Rows.Add(rowVal)
         Next
         With lcol
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
             .DataSource = allarmiDT
             .Name = columnName
             .HeaderText = columnName
@@ -146,6 +149,27 @@ Module commonFunc
 
 
     End Function
+    ''' <summary>
+    ''' On Mono, makes a page's table take its grid's edits as on .NET, whose grid hands DBNull for an
+    ''' emptied cell and writes a cell only when it was changed: Mono's grid hands "" (so AllowDBNull =
+    ''' False never fired) and writes back every cell it leaves (so an unchanged row became modified).
+    ''' </summary>
+    Public Sub TakeGridEditsAsOnNet(ByVal table As DataTable)
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return
+        AddHandler table.ColumnChanging, AddressOf EmptyCellToNull
+        AddHandler table.ColumnChanged, AddressOf UnchangedCellKept
+    End Sub
+
+    Private Sub EmptyCellToNull(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
+        If TypeOf e.ProposedValue Is String AndAlso e.ProposedValue = "" Then e.ProposedValue = DBNull.Value
+    End Sub
+
+    ''' <summary>A value written as it was leaves the row as it was: the edit it opened is dropped.</summary>
+    Private Sub UnchangedCellKept(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
+        If Not (e.Row.HasVersion(DataRowVersion.Current) AndAlso e.Row.HasVersion(DataRowVersion.Proposed)) Then Return
+        If Object.Equals(e.Row(e.Column, DataRowVersion.Proposed), e.Row(e.Column, DataRowVersion.Current)) Then e.Row.CancelEdit()
+    End Sub
+
     ''' <summary>
     ''' The table passed must have an Attiva column. If the query fails, only a message is shown and
     ''' the combo keeps its old source.

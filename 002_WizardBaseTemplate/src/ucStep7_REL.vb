@@ -124,6 +124,10 @@ Public Class ucStep7_REL
 
     End Sub
     Private Sub dgRelMac_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgRelMac.CellBeginEdit
+        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
+        ' its own, which only choosing another row ends: ended here, so typed values are stored at
+        ' once, as on .NET.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgRelMac.BindingContext(dgRelMac.DataSource).EndCurrentEdit()
         Dim dt As DataTable
         Dim rw As DataRow
 
@@ -163,6 +167,8 @@ Public Class ucStep7_REL
             e.Cancel = True
         End If
 
+        ' Mono would commit the refused value again after each message, without end: it is dropped.
+        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgRelMac.CancelEdit()
     End Sub
     Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)
         ' This call is required by the Windows Form Designer.

@@ -185,6 +185,10 @@ Public Class ucStep8_ALM
     End Sub
 
     Private Sub dgAllarmi_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgAllarmi.CellBeginEdit
+        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
+        ' its own, which only choosing another row ends: ended here, so typed values are stored at
+        ' once, as on .NET.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgAllarmi.BindingContext(dgAllarmi.DataSource).EndCurrentEdit()
         With CType(dgAllarmi.DataSource, DataTable)
             ' Existing rows lock columns 2 and 4, the machine ID and the alarm ID. Rows added
             ' since the last save, and the grid's new-row line (index equal to Rows.Count), stay
@@ -222,6 +226,8 @@ Public Class ucStep8_ALM
             MsgBox(msg, MsgBoxStyle.Exclamation)
             e.Cancel = True
         End If
+        ' Mono would commit the refused value again after each message, without end: it is dropped.
+        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgAllarmi.CancelEdit()
     End Sub
 
     Public Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)

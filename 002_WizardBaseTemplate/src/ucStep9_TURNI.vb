@@ -151,6 +151,10 @@ Public Class ucStep9_TURNI
     End Sub
 
     Private Sub dgTurni_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgTurni.CellBeginEdit
+        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
+        ' its own, which only choosing another row ends: ended here, so typed values are stored at
+        ' once, as on .NET.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.BindingContext(dgTurni.DataSource).EndCurrentEdit()
         Dim dt As DataTable = dgTurni.DataSource
         ' The grid's new-row placeholder has no DataTable row yet, so the index is checked before
         ' reading RowState.
@@ -181,11 +185,13 @@ Public Class ucStep9_TURNI
         Dim durMM As Integer
 
         If e.ColumnIndex = 9 Or e.ColumnIndex = 10 Then
+            ' The typed text: Mono hands the parsed Date as e.FormattedValue, .NET the text.
+            Dim testoOrario As Object = dgTurni.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue
             ' An empty time is not checked here, so a required empty field is reported by
             ' dgTurni_DataError instead.
-            If e.FormattedValue <> "" Then
+            If testoOrario <> "" Then
 
-                If IsDate(e.FormattedValue) = False Then
+                If IsDate(testoOrario) = False Then
                     Dim msg As String
 
                     msg = GetCaption("msgFormatoOra")
@@ -206,14 +212,14 @@ Public Class ucStep9_TURNI
                             val = val.TimeOfDay.ToString
                             goNext = True
                         End If
-                        checkDate = e.FormattedValue
+                        checkDate = testoOrario
                     Else
                         If dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value Is System.DBNull.Value = False Then
                             checkDate = dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value
                             checkDate = checkDate.TimeOfDay.ToString
                             goNext = True
                         End If
-                        val = e.FormattedValue
+                        val = testoOrario
                     End If
 
 
@@ -261,6 +267,13 @@ Public Class ucStep9_TURNI
             e.Cancel = True
         End If
 
+        ' Mono parses the typed time before CellValidating and reports a text that is no time here.
+        If TypeOf e.Exception Is FormatException Then
+            MsgBox(GetCaption("msgFormatoOra"))
+            e.Cancel = True
+        End If
+        ' Mono would commit the refused value again after each message, without end: it is dropped.
+        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.CancelEdit()
     End Sub
 
     Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)
