@@ -28,6 +28,22 @@ Public Class DatabaseSetupTests
     End Sub
 
     <Test>
+    Public Sub Step2_DataSourceList_NoSelectionOrNoSuchSource_AndAListedNameWithoutItsKey()
+        Dim page As New ucStep2(Sub(enabled, button) Return, Nothing)
+        page.OdbcNameComboBox.Items.Add("Line1_OEE")
+        page.OdbcNameComboBox.SelectedIndex = 0
+        page.OdbcNameComboBox.SelectedIndex = -1
+        Using list = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources")
+            list.SetValue("Line1_OEE", "SQL Server")
+            Try
+                Assert.IsFalse(page.FindOdbc("Line1_OEE").Exist)
+            Finally
+                list.DeleteValue("Line1_OEE")
+            End Try
+        End Using
+    End Sub
+
+    <Test>
     Public Sub Step2_RefusesLoginWithoutCreateRight_WrongPassword_AndSecondRestore()
         AppHost.StartAs(GetType(StartClass).Assembly)
         Dim page As New ucStep2(Nothing, Nothing)

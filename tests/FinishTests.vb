@@ -212,9 +212,20 @@ Public Class FinishTests
         Using answers As New Dialogs()
             Assert.IsEmpty(StartClass.Crea_DataLogger())
             Assert.IsEmpty(StartClass.Crea_VariabiliMacchine())
+            Dim sysVar = Path.Combine(TestContext.CurrentContext.TestDirectory, "SysVar.xml")
+            File.Move(sysVar, sysVar & ".away")
+            Try
+                Assert.IsFalse(StartClass.Crea_Variabile_SysVar())
+            Finally
+                File.Move(sysVar & ".away", sysVar)
+            End Try
+            Assert.IsNull(Doc(".movrealtimedb").SelectSingleNode("//Variable[Name='_SysVar_']"))
+            StartClass.projectSettings.dbName = "NoSuch_OEE"
+            Assert.AreEqual("Il backup database ha restituito un errore", commonFunc.BackUP_DB())
+            Assert.IsFalse(File.Exists(Path.Combine(dir, "OEE_Backup", "RestoreDB.cmd")))
             StartClass.projectSettings.dbServerInstance = "dbhost\OEE"
             Assert.AreEqual("Il server DB non è locale. Il backup del database non verrà eseguito", commonFunc.BackUP_DB())
-            Assert.AreEqual(2, answers.Messages.Count)
+            Assert.AreEqual(4, answers.Messages.Count, String.Join("|", answers.Messages))
         End Using
     End Sub
 

@@ -62,6 +62,18 @@ Public Class PageTests
         Return row
     End Function
 
+    ''' <summary>
+    ''' Sorts the grid on the column sortBy, descending, as a click on its header does, and tells
+    ''' whether the cell in column of the row then shown first can be edited.
+    ''' </summary>
+    Private Shared Function FirstSortedRowEditable(ByVal grid As DataGridView, ByVal sortBy As String, ByVal column As Integer) As Boolean
+        grid.CurrentCell = Nothing
+        grid.Sort(grid.Columns(sortBy), ComponentModel.ListSortDirection.Descending)
+        grid.CurrentCell = grid.Rows(0).Cells(column)
+        FirstSortedRowEditable = grid.IsCurrentCellInEditMode
+        grid.CancelEdit()
+    End Function
+
     <Test, Order(4)>
     Public Sub Page4_Units_AddSaveEdit_WithExitCodesAndRules()
         Dim page = Enter(New ucStep4_UDM(AddressOf SetCaption))
@@ -86,6 +98,9 @@ Public Class PageTests
         Assert.AreEqual("Scatole grandi", OeeDatabase.Sql("select Descrizione from trk2.tUDM where ID = ?", boxId))
         Assert.AreEqual(7, units.Rows.Count)
         Assert.AreEqual(units.Rows.Count, page.dgUDM.Rows.Count)
+        ' A unit added after a sort still gets its code.
+        AddRow(units, "Codice", "ZZ", "Descrizione", "Zeta")
+        Assert.IsTrue(FirstSortedRowEditable(page.dgUDM, "Codice", 1))
     End Sub
 
     <Test, Order(5)>
@@ -125,6 +140,8 @@ Public Class PageTests
         Assert.AreEqual("Linea due", OeeDatabase.Sql("select Descrizione from dbo.tPrRisorsa where Codice = 'Line-2'"))
         TypeInto(page.dgMAC, 1, "Descrizione", "Pressa 1", "Codice")
         Assert.AreEqual(0, page.ExitAction())
+        AddRow(machines, "Codice", "ZZ", "Descrizione", "Zeta", "IDLogicaConteggio", 1, "ID_UDM_Base", pz, "ID_UDM_In", pz, "ID_UDM_Out", pz)
+        Assert.IsTrue(FirstSortedRowEditable(page.dgMAC, "Codice", 1))
     End Sub
 
     <Test, Order(6)>
@@ -145,6 +162,14 @@ Public Class PageTests
         Click(page.cmdSalvaRIC)
         Assert.AreEqual(0, page.ExitAction())
         Assert.AreEqual(2, OeeDatabase.Sql("select count(*) from trk2.tRicette where Descrizione like 'Ricetta 1%'"))
+
+        ' After a sort, Duplica copies the row shown selected, and the copy's code can be edited.
+        page.dgRicette.Sort(page.dgRicette.Columns("Codice"), ComponentModel.ListSortDirection.Descending)
+        page.dgRicette.ClearSelection()
+        page.dgRicette.Rows(0).Selected = True
+        Click(page.cmdDuplicaRIC)
+        Assert.AreEqual(1, recipes.Select("Codice = 'R1-2-2'").Length)
+        Assert.IsTrue(FirstSortedRowEditable(page.dgRicette, "Codice", 1))
     End Sub
 
     <Test, Order(7)>
@@ -162,6 +187,8 @@ Public Class PageTests
         Next
         Assert.AreEqual({"msgRELExitErr2", "msgRELExitErr3", "msgRELExitErr2"}.Select(Function(k) GetCaption(k)).ToArray(), answers.Messages.ToArray())
         Assert.AreEqual(0, page.ExitAction())
+        AddRow(page.dgRelMac.DataSource, "IDRicetta", OeeDatabase.Sql("select ID from trk2.tRicette where Codice = 'R1-2'"), "CodiceRicetta", "R1-2", "IdealRunRate", 60)
+        Assert.IsTrue(FirstSortedRowEditable(page.dgRelMac, "CodiceRicetta", 3))
     End Sub
 
     <Test, Order(8)>
@@ -190,12 +217,15 @@ Public Class PageTests
         Click(page.cmdSalvaAllarmi)
         Assert.AreEqual(3, OeeDatabase.Sql("select IDGruppoAllarme from trk2.tStatusLogCfg where Descrizione = 'Pump'"))
 
+        ' Sorted by description, descending: the row shown first, Pump-2 of group 1, is copied.
+        page.dgAllarmi.Sort(page.dgAllarmi.Columns("Descrizione"), ComponentModel.ListSortDirection.Descending)
         page.dgAllarmi.ClearSelection()
         page.dgAllarmi.Rows(0).Selected = True
         Click(page.cmdDuplicaAllarme)
         Dim copy As DataRow = alarms.Rows(2)
-        Assert.AreEqual("Pump-2-2", copy("Descrizione"))
-        Assert.AreEqual(2, copy("ID_Resource_Alarm"))
+        Assert.AreEqual({"Pump-2-2", 2, 1}, {copy("Descrizione"), copy("ID_Resource_Alarm"), copy("IDGruppoAllarme")})
+        Assert.AreEqual({0, 1}, {alarms.Rows(0)("ID_Resource_Alarm"), alarms.Rows(1)("ID_Resource_Alarm")})
+        Assert.IsTrue(FirstSortedRowEditable(page.dgAllarmi, "Descrizione", 2))
 
         AnswerWith(DialogResult.OK)
         Assert.AreEqual(2, page.ExitAction())
@@ -234,13 +264,16 @@ Public Class PageTests
         Assert.AreEqual(0, page.ExitAction())
         Assert.AreEqual(7, OeeDatabase.Sql("select count(*) from trk2.tTrkShift where Attivo = 1 and ID_Resource = ?", machines(1)))
 
-        ' Through the grid: a text that is no time gets the page's message; a start of 07:00 with the
-        ' end 06:00 makes a shift of 23 hours to the next day, and is saved.
+        ' Through the grid: a start equal to the end makes a shift of a whole day; a text that is no
+        ' time gets the page's message; a start of 07:00 with the end 06:00 makes a shift of 23 hours
+        ' to the next day, and is saved.
+        Dim monday As DataRow = CType(page.dgTurni.DataSource, DataTable).Rows(0)
+        TypeInto(page.dgTurni, 0, "OraInizio", "06:00", "OraFine")
+        Assert.AreEqual(1440, monday("DurationMin"))
         AnswerWith(DialogResult.OK)
         TypeInto(page.dgTurni, 0, "OraInizio", "abc", "OraFine")
         Assert.AreEqual({GetCaption("msgFormatoOra")}, answers.Messages.ToArray())
         TypeInto(page.dgTurni, 0, "OraInizio", "07:00", "OraFine")
-        Dim monday As DataRow = CType(page.dgTurni.DataSource, DataTable).Rows(0)
         Assert.AreEqual({7, 0, 1380}, {CInt(monday("HHStart")), CInt(monday("MMStart")), CInt(monday("DurationMin"))})
         Assert.AreEqual(True, monday("EndsNextDay"))
         Dim id As Integer = monday("ID")
@@ -273,6 +306,9 @@ Public Class PageTests
                                             answers.Messages.Clear()
                                         Next
                                         okAfterLast = dlg.OK_Button.Enabled
+                                        TypeInto(grid, 0, "Inizio", "15:00", "Turno")
+                                        typed.Add("15:00:" & String.Join("", answers.Messages))
+                                        grid.CancelEdit()
                                         template = dlg.TabellaBase
                                         dlg.OK_Button.PerformClick()
                                     End Sub
@@ -280,7 +316,7 @@ Public Class PageTests
             Click(page.cmdCreaTurni)
         End Using
         Assert.IsTrue(fineHidden)
-        Assert.AreEqual({"abc:" & GetCaption("msgCreaTurniFormato"), "05:00:" & GetCaption("msgCreaTurniOrdine2"), "14:00:"}, typed.ToArray())
+        Assert.AreEqual({"abc:" & GetCaption("msgCreaTurniFormato"), "05:00:" & GetCaption("msgCreaTurniOrdine2"), "14:00:", "15:00:" & GetCaption("msgCreaTurniOrdine2")}, typed.ToArray())
         Assert.IsFalse(okBeforeLast)
         Assert.IsTrue(okAfterLast)
         Assert.AreEqual({"14:00", "06:00"}, template.Rows.Cast(Of DataRow).Select(Function(r) CDate(r("Fine")).ToString("HH:mm")).ToArray())
@@ -288,6 +324,18 @@ Public Class PageTests
         Assert.AreEqual({480, 960}, week.Select(Function(r) CInt(r("DurationMin"))).Distinct().OrderBy(Function(m) m).ToArray())
         Assert.AreEqual(14, week.Length)
         Assert.AreEqual(week.Length, page.dgTurni.Rows.Count)
+        Assert.IsTrue(FirstSortedRowEditable(page.dgTurni, "ShiftCode", 2))
+    End Sub
+
+    <Test>
+    Public Sub Captions_WhenTheirQueryFails_LeaveThePageAsItIs()
+        commonFunc.Language_ID = -1
+        Try
+            Assert.IsNull(commonFunc.SetCaptions(New ucStep4_UDM(AddressOf SetCaption)))
+            Assert.Contains("Can not open connection ! ", answers.Messages)
+        Finally
+            commonFunc.Language_ID = 1
+        End Try
     End Sub
 
     ''' <summary>Types text into a cell of a grid and moves on to the row's cell leaveTo, as Tab does.</summary>
@@ -316,6 +364,8 @@ Public Class PageTests
             Assert.AreEqual(If(logic = enLogicaConteggio.lcLordiBuoni, {"PzOK", "PzTot"}, {"PzOK", "PzSC"}), required)
         Next
 
+        ' Back to the first machine with no click in the grid between.
+        page.cmbIOMacc.SelectedIndex = 0
         ' A tag cell's editing combo starts on the cell's own tag: passing through a cell keeps it.
         Dim grid As DataGridView = page.dgIO
         grid.CurrentCell = grid.Rows(0).Cells("TagMovicon")
@@ -335,6 +385,20 @@ Public Class PageTests
             Next
         Next
         Assert.AreEqual(0, page.ExitAction())
+
+        ' Entered again on the first machine, the grid shows the new table that Finish reads; Carica
+        ' after a machine is added sizes the tables to the new list.
+        page.cmbIOMacc.SelectedIndex = 0
+        Assert.AreEqual(0, page.EnterAction())
+        Assert.AreSame(StartClass.IOTable(0), grid.DataSource)
+        OeeDatabase.Sql("insert into dbo.tPrRisorsa (Codice, Descrizione, IDLogicaConteggio, ID_UDM_Base, ID_UDM_In, ID_UDM_Out, Attiva) select 'ZZ', 'Zeta', 1, ID, ID, ID, 1 from trk2.tUDM where Codice = 'PZ'")
+        Try
+            Click(page.cmdIOCarica)
+            page.cmbIOMacc.SelectedIndex = page.cmbIOMacc.Items.Count - 1
+            Assert.AreSame(StartClass.IOTable(page.cmbIOMacc.SelectedIndex), grid.DataSource)
+        Finally
+            OeeDatabase.Sql("delete from dbo.tPrRisorsa where Codice = 'ZZ'")
+        End Try
     End Sub
 
 End Class

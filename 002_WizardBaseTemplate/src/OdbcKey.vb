@@ -25,8 +25,8 @@ Public Class OdbcKey
     Public Sub New(ByVal nome As String, ByVal tipo As DataSourceType)
         DsnName = nome
         DsnType = tipo
-        ' Exist takes the result of GetParameters, which is False for an empty name or when
-        ' reading the registry throws.
+        ' Exist takes the result of GetParameters, which is False for an empty name, a name with
+        ' no key under ODBC.INI or when reading the registry throws.
         If GetParameters() Then
             Exist = True
         Else
@@ -85,7 +85,7 @@ Public Class OdbcKey
                         End Select
                     Next
                 Else
-                    Return True
+                    Return False
                 End If
                 ' se la cartella secondaria esiste, allora 
                 If Not reg_secondary Is Nothing Then

@@ -960,7 +960,7 @@ Public Class StartClass
 
             '-- Crea la struttura _SysVar_
             If xmlEle Is Nothing Then
-                If Not Create_SysVar_Structure(realtimedbdoc) Then ret = False
+                If Not Create_SysVar_Structure(realtimedbdoc) Then Return False
             End If
             '-- Crea la variabile _SysVar_
             CreateVariable(realtimedbdoc, "_SysVar_", Enumerations.eVariableType.enum_VAR_TYPE_STRUCT, "_SysVar_", "")

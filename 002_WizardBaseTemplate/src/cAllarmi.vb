@@ -152,11 +152,13 @@ Public Class cAllarmi
             tAllarmi.Columns("ID_Resource_Alarm").Unique = False
 
 
-            Dim DR As DataRow = tAllarmi.Rows.Add(tAllarmi.Rows(DG.SelectedRows(0).Index).ItemArray)
+            ' The row the grid shows as selected, in any sort order.
+            Dim DRSource As DataRow = CType(DG.SelectedRows(0).DataBoundItem, DataRowView).Row
+            Dim DR As DataRow = tAllarmi.Rows.Add(DRSource.ItemArray)
             ' Example: alarm 5 "Pump" becomes 6 "Pump-2"; if those are taken, "Pump-2-2" and 7, 8
             ' and so on.
-            DR("ID_Resource_Alarm") = tAllarmi.Rows(DG.SelectedRows(0).Index).Item("ID_Resource_Alarm") + 1
-            DR("Descrizione") = tAllarmi.Rows(DG.SelectedRows(0).Index).Item("Descrizione") & "-2"
+            DR("ID_Resource_Alarm") = DRSource.Item("ID_Resource_Alarm") + 1
+            DR("Descrizione") = DRSource.Item("Descrizione") & "-2"
 
             ' Quotes are doubled so the description stays a valid filter literal.
             tAllarmi.DefaultView.RowFilter = "Descrizione='" + Replace(Trim(DR("Descrizione")), "'", "''") + "'"

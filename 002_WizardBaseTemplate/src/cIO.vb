@@ -20,7 +20,9 @@ Public Class cIO
             IDMac = IDMacchina
             MacIdx = Index
             ' Mono would put the kept combo column first on the new binding: the binding builds
-            ' them all again in the SELECT's order, as on the first call.
+            ' them all again in the SELECT's order, as on the first call. Unbound first, as Mono
+            ' fails to clear the columns of a grid whose current cell is in the hidden first column.
+            DG.DataSource = Nothing
             DG.Columns.Clear()
             DG.DataSource = tIO(Index)
         End If

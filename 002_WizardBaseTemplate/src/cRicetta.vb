@@ -118,11 +118,11 @@ Public Class cRicetta
             ' the "-2" suffix is applied.
             tRicetta.Columns("Descrizione").Unique = False
             tRicetta.Columns("Codice").Unique = False
-            ' The selected grid index is used as the table index, so grid and table row order must
-            ' match.
-            Dim drNew As DataRow = tRicetta.Rows.Add(tRicetta.Rows(DG.SelectedRows.Item(0).Index).ItemArray)
-            drNew.Item("Descrizione") = tRicetta.Rows(DG.SelectedRows.Item(0).Index).Item("Descrizione") & "-2"
-            drNew.Item("Codice") = Trim(tRicetta.Rows(DG.SelectedRows.Item(0).Index).Item("Codice")) & "-2"
+            ' The row the grid shows as selected, in any sort order.
+            Dim drSource As DataRow = CType(DG.SelectedRows.Item(0).DataBoundItem, DataRowView).Row
+            Dim drNew As DataRow = tRicetta.Rows.Add(drSource.ItemArray)
+            drNew.Item("Descrizione") = drSource.Item("Descrizione") & "-2"
+            drNew.Item("Codice") = Trim(drSource.Item("Codice")) & "-2"
             tRicetta.Columns("Descrizione").Unique = True
             tRicetta.Columns("Codice").Unique = True
         ElseIf DG.SelectedRows.Count = 0 Then

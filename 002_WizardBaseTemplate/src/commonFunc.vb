@@ -392,7 +392,7 @@ Module commonFunc
             If cntrl.GetType.Equals(GetType(DataGridView)) Then
                 dataGV = cntrl
                 tmpTable = ReadCaptions(dataGV.Name, Language_ID)
-                If tmpTable.Rows.Count > 0 Then
+                If tmpTable IsNot Nothing AndAlso tmpTable.Rows.Count > 0 Then
                     For Each dgc In dataGV.Columns
                         foundRows = tmpTable.Select("NomeColonna='" & dgc.Name & "'")
                         If foundRows.Length > 0 Then
@@ -402,7 +402,7 @@ Module commonFunc
                 End If
             Else
                 tmpTable = ReadCaptions(cntrl.Name, Language_ID)
-                If tmpTable.Rows.Count > 0 Then
+                If tmpTable IsNot Nothing AndAlso tmpTable.Rows.Count > 0 Then
                     cntrl.Text = CType(tmpTable.Rows(0)("Caption"), String)
                 End If
 
@@ -411,7 +411,7 @@ Module commonFunc
 
         ' Nome del programma
         tmpTable = ReadCaptions(currUC.Name, Language_ID)
-        If tmpTable.Rows.Count > 0 Then
+        If tmpTable IsNot Nothing AndAlso tmpTable.Rows.Count > 0 Then
             Return CType(tmpTable.Rows(0)("Caption"), String)
         Else
             Return Nothing
@@ -448,12 +448,15 @@ Module commonFunc
             If Not Directory.Exists(outDir) Then
                 Directory.CreateDirectory(outDir)
             End If
-            ' WITH INIT overwrites any earlier backup in the same file, and -E logs in with
-            ' Windows authentication.
-            ccmd = "sqlcmd -E -S " & projectSettings.dbServerInstance & " -Q ""BACKUP DATABASE " & dbName & " TO DISK='" & outDir & dbName & ".bak' WITH INIT"" "
+            ' WITH INIT overwrites any earlier backup in the same file, -E logs in with Windows
+            ' authentication and -b makes a failed statement end sqlcmd with a non-zero exit code.
+            ccmd = "-E -b -S " & projectSettings.dbServerInstance & " -Q ""BACKUP DATABASE " & dbName & " TO DISK='" & outDir & dbName & ".bak' WITH INIT"" "
             ' Blocks until sqlcmd ends, so the .bak is complete before the restore script is
             ' written.
-            ris = Shell(ccmd, AppWinStyle.MinimizedFocus, True)
+            Using sqlcmd As Process = Process.Start(New ProcessStartInfo("sqlcmd", ccmd) With {.WindowStyle = ProcessWindowStyle.Minimized})
+                sqlcmd.WaitForExit()
+                ris = sqlcmd.ExitCode
+            End Using
             If ris <> 0 Then
                 Return "Il backup database ha restituito un errore"
             End If

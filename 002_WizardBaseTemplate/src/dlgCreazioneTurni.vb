@@ -128,6 +128,14 @@ Public Class dlgCreazioneTurni
                     ElseIf e.RowIndex = 0 And dgNumTurni.RowCount = 1 And Not e.Cancel Then
                         OK_Button.Enabled = True
                     End If
+                    ' An earlier row edited later must stay before the next shift's start.
+                    If Not e.Cancel And e.RowIndex < dgNumTurni.Rows.Count - 1 Then
+                        Cella = dgNumTurni.Rows(e.RowIndex + 1).Cells(e.ColumnIndex)
+                        If Cella.FormattedValue <> "" AndAlso CDate(testoOrario) >= CDate(Cella.FormattedValue) Then
+                            MsgBox(GetCaption("msgCreaTurniOrdine2"))
+                            e.Cancel = True
+                        End If
+                    End If
 
                 End If
             End If

@@ -124,14 +124,16 @@ Public Class ucStep10_IO
         End If
         InitIO = False
         ' Needs at least one machine in the list; with none, SelectedItem is Nothing and reading
-        ' ID fails.
+        ' ID fails. The tables are new, so the grid is bound again even for the same machine.
         Dim rv As DataRowView = CType(cmbIOMacc.SelectedItem, DataRowView)
-        _IO.PopulateGrid(dgIO, CInt(rv("ID")), cmbIOMacc.SelectedIndex, False)
+        _IO.PopulateGrid(dgIO, CInt(rv("ID")), cmbIOMacc.SelectedIndex, True)
 
     End Sub
 
     Private Sub cmdIOCarica_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdIOCarica.Click
-        Call FillCombo(cmbIOMacc, "tPrRisorsa", "Descrizione", "ID", "Macchina")
+        ' Refills the list under the guard and sizes the tables to it, as on entering the page.
+        Call LoadIO()
+        _IO.CreateIOList()
     End Sub
 
     Private Sub cmbIOMacc_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIOMacc.SelectedIndexChanged

@@ -856,7 +856,7 @@ Public Class ucStep2
 
     Private Sub OdbcNameComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OdbcNameComboBox.SelectedIndexChanged
 
-        If memOdbc.DsnList.Count >= OdbcNameComboBox.SelectedIndex Then
+        If OdbcNameComboBox.SelectedIndex >= 0 And memOdbc.DsnList.Count > OdbcNameComboBox.SelectedIndex Then
             memSelectedKey.DsnName = memOdbc.DsnList.GetKey(OdbcNameComboBox.SelectedIndex)
             memSelectedKey.type = CType(memOdbc.DsnList.GetByIndex(OdbcNameComboBox.SelectedIndex), Enumerations.DataSourceType)
 

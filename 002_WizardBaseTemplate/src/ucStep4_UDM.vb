@@ -112,7 +112,7 @@ Public Class ucStep4_UDM
         Dim dt As DataTable = CType(dgUDM.DataSource, DataTable)
         ' An index at or beyond Rows.Count is the grid's new-row line, which has no DataRow yet,
         ' so it is left editable.
-        If dt.Rows.Count > e.RowIndex AndAlso dt.Rows(e.RowIndex).RowState <> DataRowState.Added Then
+        If dt.Rows.Count > e.RowIndex AndAlso CType(dgUDM.Rows(e.RowIndex).DataBoundItem, DataRowView).Row.RowState <> DataRowState.Added Then
             Select Case e.ColumnIndex
                 ' Column 1 is the key column, locked once a row is no longer in the Added state.
                 Case 1

@@ -108,7 +108,7 @@ Public Class ucStep5_MACC
         ' Expects the grid to be bound directly to a DataTable. The Rows.Count test skips the
         ' new-row line, which has no DataRow yet.
         Dim dt As DataTable = CType(dgMAC.DataSource, DataTable)
-        If dt.Rows.Count > e.RowIndex AndAlso dt.Rows(e.RowIndex).RowState <> DataRowState.Added Then
+        If dt.Rows.Count > e.RowIndex AndAlso CType(dgMAC.Rows(e.RowIndex).DataBoundItem, DataRowView).Row.RowState <> DataRowState.Added Then
             Select Case e.ColumnIndex
                 ' These columns can only be set on rows still in the Added state. Adding or
                 ' removing a column in the grid shifts these indexes.

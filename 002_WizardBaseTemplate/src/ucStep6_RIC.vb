@@ -134,7 +134,7 @@ Public Class ucStep6_RIC
         ' stay editable in every column. For existing rows only columns 1, 3 and 4 are cancelled.
         ' VB Case blocks do not fall through, so those three empty Cases exit the Select and reach
         ' the Cancel below.
-        If DtRIC.Rows.Count > e.RowIndex AndAlso DtRIC.Rows(e.RowIndex).RowState <> DataRowState.Added Then 'non è in inserimento,quindi è già esistente
+        If DtRIC.Rows.Count > e.RowIndex AndAlso CType(dgRicette.Rows(e.RowIndex).DataBoundItem, DataRowView).Row.RowState <> DataRowState.Added Then 'non è in inserimento,quindi è già esistente
             Select Case e.ColumnIndex
                 Case 1
                 Case 3

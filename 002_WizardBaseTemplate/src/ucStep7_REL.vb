@@ -136,7 +136,7 @@ Public Class ucStep7_REL
         ' Columns 2 and 3 may be edited only on rows added since the table was last loaded or
         ' saved. The count check skips the grid's empty new-row line, which has no DataRow yet.
         If dt.Rows.Count > e.RowIndex Then
-            rw = dt.Rows(e.RowIndex)
+            rw = CType(dgRelMac.Rows(e.RowIndex).DataBoundItem, DataRowView).Row
             If rw.RowState <> DataRowState.Added Then
                 Select Case e.ColumnIndex
                     Case 2, 3

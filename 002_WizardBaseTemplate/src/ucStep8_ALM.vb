@@ -190,11 +190,13 @@ Public Class ucStep8_ALM
         ' once, as on .NET.
         If Type.GetType("Mono.Runtime") IsNot Nothing Then dgAllarmi.BindingContext(dgAllarmi.DataSource).EndCurrentEdit()
         With CType(dgAllarmi.DataSource, DataTable)
+            ' Duplica filters the table's view while it numbers the copy: Mono would open the current
+            ' cell on each filtered row and write its value into the next row shown there.
+            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso .DefaultView.RowFilter <> "" Then e.Cancel = True
             ' Existing rows lock columns 2 and 4, the machine ID and the alarm ID. Rows added
             ' since the last save, and the grid's new-row line (index equal to Rows.Count), stay
-            ' editable in every column. This relies on grid row order matching the table's row
-            ' order.
-            If .Rows.Count > e.RowIndex AndAlso .Rows(e.RowIndex).RowState <> DataRowState.Added Then
+            ' editable in every column. The row is the one the grid shows, in any sort order.
+            If .Rows.Count > e.RowIndex AndAlso CType(dgAllarmi.Rows(e.RowIndex).DataBoundItem, DataRowView).Row.RowState <> DataRowState.Added Then
                 Select Case e.ColumnIndex
 #Region "che bisogno c'è?"
                     Case 2      'La macchinaID non si deve cambiare se la riga è già esistente nella tabella.

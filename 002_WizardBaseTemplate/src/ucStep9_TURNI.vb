@@ -109,6 +109,8 @@ Public Class ucStep9_TURNI
             ' Only after confirmation, since generated shifts replace those of the current
             ' machine.
             If MsgBox(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Exclamation) = MsgBoxResult.Yes Then
+                ' Mono would open the current cell on each shift added and lose a row of the grid.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.CurrentCell = Nothing
                 _TURNI.CreaTurni(dlgCreazioneTurni.TabellaBase)
             End If
         End If
@@ -155,11 +157,11 @@ Public Class ucStep9_TURNI
         ' its own, which only choosing another row ends: ended here, so typed values are stored at
         ' once, as on .NET.
         If Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.BindingContext(dgTurni.DataSource).EndCurrentEdit()
-        Dim dt As DataTable = dgTurni.DataSource
-        ' The grid's new-row placeholder has no DataTable row yet, so the index is checked before
-        ' reading RowState.
-        If dt.Rows.Count > e.RowIndex Then
-            If dt.Rows(e.RowIndex).RowState <> DataRowState.Added Then
+        ' The row the grid shows, in any sort order; the table also holds the shifts deleted since
+        ' the last save. The grid's new-row placeholder has no row, or one not yet in the table.
+        Dim rv As DataRowView = TryCast(dgTurni.Rows(e.RowIndex).DataBoundItem, DataRowView)
+        If rv IsNot Nothing AndAlso Not rv.IsNew Then
+            If rv.Row.RowState <> DataRowState.Added Then
                 Select Case e.ColumnIndex
                     ' Columns 2 and 3 can be edited only on rows added since the last save.
                     Case 2, 3
@@ -238,7 +240,8 @@ Public Class ucStep9_TURNI
                             ' 06:00 becomes 06:00 + 1 day, giving 480 minutes and EndsNextDay = 1.
                             val = val.AddDays(1)
                             durata = val.Subtract(checkDate)
-                            durMM = durata.Hours * 60 + durata.Minutes
+                            ' An end equal to the start is a whole day, 1440 minutes.
+                            durMM = durata.TotalMinutes
                             dgTurni.Rows(e.RowIndex).Cells("DurationMin").Value = durMM
                             dgTurni.Rows(e.RowIndex).Cells("HHStart").Value = checkDate.Hour
                             dgTurni.Rows(e.RowIndex).Cells("MMStart").Value = checkDate.Minute
