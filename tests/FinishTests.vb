@@ -225,7 +225,7 @@ Public Class FinishTests
             Assert.IsFalse(File.Exists(Path.Combine(dir, "OEE_Backup", "RestoreDB.cmd")))
             StartClass.projectSettings.dbServerInstance = "dbhost\OEE"
             Assert.AreEqual("Il server DB non è locale. Il backup del database non verrà eseguito", commonFunc.BackUP_DB())
-            Assert.AreEqual(4, answers.Messages.Count, String.Join("|", answers.Messages))
+            Assert.AreEqual(3, answers.Messages.Count, String.Join("|", answers.Messages))
         End Using
     End Sub
 

@@ -102,6 +102,9 @@ Public Class OdbcKey
                 ' A registry read error is shown in a message box and reported as False.
                 MsgBox("exception: " & ex.Message)
                 Return False
+            Finally
+                If Not reg_primary Is Nothing Then reg_primary.Close()
+                If Not reg_secondary Is Nothing Then reg_secondary.Close()
             End Try
         Else
             Return False

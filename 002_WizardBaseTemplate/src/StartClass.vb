@@ -1001,7 +1001,7 @@ Public Class StartClass
         Try
             If Not fsTemplate.Exists Then
                 MsgBox(GetXmlMessage("File SysVar.xml non trovato! Impossibile creare la struttura _SysVar_"), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Wizard OEE")
-                ret = False
+                Return False
             End If
 
             '-- Carica in memoria il file _SysVar_

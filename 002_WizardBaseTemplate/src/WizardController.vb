@@ -65,6 +65,7 @@ Public Class WizardController
             Throw New Exception("Wizard has already been started")
         End If
         _complete = False
+        _allowClose = False
         _wizardIndex = 0
         ' Errors while preparing the first page are swallowed, so the dialog is displayed even if
         ' EnterAction fails.

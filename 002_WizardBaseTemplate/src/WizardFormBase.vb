@@ -226,6 +226,7 @@ Partial Public Class WizardFormBase
                 p.StartInfo.FileName = fileInf.FullName
                 p.StartInfo.CreateNoWindow = True
                 p.Start()
+                p.Dispose()
             Else
                 ' Showing the full path tells the user exactly where the manual was looked
                 ' for.

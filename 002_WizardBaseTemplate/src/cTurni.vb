@@ -207,7 +207,7 @@ Public Class cTurni
             CheckExit = 2
             Exit Function
         End If
-        If NumMacchine > commonFunc.CountDistinct("trk2.tTrkShift", "ID_Resource", "") Then
+        If NumMacchine > commonFunc.CountDistinct("trk2.tTrkShift", "ID_Resource", "Attivo") Then
             CheckExit = 3
             Exit Function
         End If

@@ -80,6 +80,7 @@ Public Class ucStep2
                 Next
             End If
 
+            If Not mack Is Nothing Then mack.Close()
             mack = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources", False)
 
             'is there a key
@@ -94,6 +95,8 @@ Public Class ucStep2
 
         Catch ex As Exception
             MsgBox(StartClass.GetXmlMessage("FindOdbc - exception: ") & ex.Message, MsgBoxStyle.Exclamation, "Wizard OEE")
+        Finally
+            If Not mack Is Nothing Then mack.Close()
         End Try
 
 
@@ -901,15 +904,15 @@ Public Class ucStep2
         '
         ' Save actual combobox dsn, that in case of unworkable connection will be reverted
         '
-        Dim revertDSN As String = OdbcNameComboBox.SelectedText
+        Dim revertDSN As Integer = OdbcNameComboBox.SelectedIndex
 
         If Not IsDsnCompatible(elem.DSn) Then
             MsgBox(StartClass.GetXmlMessage("La connessione creata non è compatibile con i requisiti minimi."))
-            OdbcNameComboBox.SelectedIndex = memOdbc.DsnList.IndexOfKey(revertDSN)
+            OdbcNameComboBox.SelectedIndex = revertDSN
             Exit Sub
         Else
             If MsgBox(StartClass.GetXmlMessage("Vuoi utilizzare la connessione creata per proseguire?"), MsgBoxStyle.YesNo) = MsgBoxResult.No Then
-                OdbcNameComboBox.SelectedIndex = memOdbc.DsnList.IndexOfKey(revertDSN)
+                OdbcNameComboBox.SelectedIndex = revertDSN
                 Exit Sub
             End If
         End If
@@ -955,7 +958,8 @@ Public Class ucStep2
             If item.ToUpper.Contains("PWD") Then
                 Dim elements As List(Of String) = item.Split(CType("=", Char)).ToList
                 If elements.Count >= 1 Then
-                    result.Pwd = elements(1)
+                    ' All after the first "=", as a password may hold "=" itself.
+                    result.Pwd = item.Substring(item.IndexOf("=") + 1)
                 End If
             End If
         Next
@@ -1064,6 +1068,8 @@ Public Class ucStep2
         Try
             Dim t As Type
             Dim lista As String()
+            ' No server found leaves Result unset, and the list empty.
+            If e.Result Is Nothing Then Exit Try
             t = e.Result.GetType()
 
             lista = CType(e.Result, String())
