@@ -959,7 +959,7 @@ Public Class ucStep2
                 Dim elements As List(Of String) = item.Split(CType("=", Char)).ToList
                 If elements.Count >= 1 Then
                     ' All after the first "=", as a password may hold "=" itself.
-                    result.Pwd = item.Substring(item.IndexOf("=") + 1)
+                    result.Pwd = String.Join("=", elements.Skip(1))
                 End If
             End If
         Next
