@@ -218,7 +218,7 @@ Me.FormClosing
         Return txt
     End Function
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub fLicenzaRuntime_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' If we are minimized, hide the form and show the tray icon
         If Me.WindowState = FormWindowState.Minimized Then
             Me.Visible = False
