@@ -68,7 +68,7 @@ Public Class cAllarmi
         ' depend on the column order of the query.
         DG.Columns(0).ReadOnly = True
         DG.Columns.Remove("ID_Resource_Alarm")
-        DG.Columns.Insert(2, commonFunc.CreateComboStatico("msgAllarme", 30, "ID_Resource_Alarm", GetType(Int32), True, 1))
+        DG.Columns.Insert(2, commonFunc.CreateComboStatico("msgAllarme", commonFunc.NUM_ALLARMI, "ID_Resource_Alarm", GetType(Int32), True, 1))
         DG.Columns.Remove("ValoreAllarme")
         DG.Columns.Insert(4, commonFunc.CreateComboStatico("msgAllarmeA", 2, "ValoreAllarme", GetType(Byte), True, 0))
         DG.Columns.Remove("IDGruppoAllarme")
@@ -102,14 +102,14 @@ Public Class cAllarmi
 
         commonFunc.OpenConn()
 
-        sqladap = CreateRELAdapter()
+        sqladap = CreateALMAdapter()
         sqladap.Fill(myDS)
 
         Return myDS.Tables(0)
 
     End Function
 
-    Private Function CreateRELAdapter() As OdbcDataAdapter
+    Private Function CreateALMAdapter() As OdbcDataAdapter
 
         commonFunc.OpenConn()
 
@@ -216,7 +216,7 @@ Public Class cAllarmi
     Public Function Saved() As Boolean
 
         If Not tAllarmi Is Nothing Then
-            For Each R As Object In tAllarmi.Rows
+            For Each R As DataRow In tAllarmi.Rows
                 If R.RowState <> DataRowState.Unchanged Then
                     Return False
                 End If

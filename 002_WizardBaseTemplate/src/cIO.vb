@@ -31,14 +31,13 @@ Public Class cIO
 
         ' Unlocked just to set the required flags, then locked again below.
         tIO(Index).Columns("Obbligatorio").ReadOnly = False
-        For Each R As Object In tIO(Index).Rows
+        For Each R As DataRow In tIO(Index).Rows
             ' An unknown machine gives 0, so no field is marked.
             LogicaConteggio = GetMaccLogicaConteggio(IDMac)
-            ' Logic 1 requires PzTot and PzOK, 2 PzTot and PzSC, 3 PzOK and PzSC; flags are only
-            ' set, never cleared.
-            If R("NomeCampo") = "PzTot" And (LogicaConteggio = 1 Or LogicaConteggio = 2) Then R("Obbligatorio") = 1
-            If R("NomeCampo") = "PzOK" And (LogicaConteggio = 1 Or LogicaConteggio = 3) Then R("Obbligatorio") = 1
-            If R("NomeCampo") = "PzSC" And (LogicaConteggio = 3 Or LogicaConteggio = 2) Then R("Obbligatorio") = 1
+            ' Flags are only set, never cleared.
+            If R("NomeCampo") = "PzTot" And (LogicaConteggio = enLogicaConteggio.lcLordiBuoni Or LogicaConteggio = enLogicaConteggio.lcLordiScarto) Then R("Obbligatorio") = 1
+            If R("NomeCampo") = "PzOK" And (LogicaConteggio = enLogicaConteggio.lcLordiBuoni Or LogicaConteggio = enLogicaConteggio.lcBuoniScarto) Then R("Obbligatorio") = 1
+            If R("NomeCampo") = "PzSC" And (LogicaConteggio = enLogicaConteggio.lcBuoniScarto Or LogicaConteggio = enLogicaConteggio.lcLordiScarto) Then R("Obbligatorio") = 1
         Next
 
         tIO(Index).Columns("NomeCampo").ReadOnly = True
@@ -95,19 +94,19 @@ Public Class cIO
         Return Adapter
     End Function
     ''' <summary>
-    ''' 0 complete, 1 table count wrong or a table missing, 2 a required field without tag; IDMacErr
-    ''' then holds the array index, not the machine ID.
+    ''' 0 complete, 1 table count wrong or a table missing, 2 a required field without tag; IdxMacErr
+    ''' then holds the machine's array index.
     ''' </summary>
-    Public Function CheckExit(ByVal NumMac As Integer, ByRef IDMacErr As Integer) As Integer
+    Public Function CheckExit(ByVal NumMac As Integer, ByRef IdxMacErr As Integer) As Integer
 
         If tIO.Length <> NumMac Then Return 1
-        IDMacErr = -1
+        IdxMacErr = -1
         For index As Integer = tIO.GetLowerBound(0) To tIO.GetUpperBound(0)
             If Not IsNothing(tIO(index)) Then
                 For Each row As DataRow In tIO(index).Rows
                     If IsDBNull(row.Item("TagMovicon")) Then
                         If row.Item("Obbligatorio") Then
-                            IDMacErr = index
+                            IdxMacErr = index
                             Return 2
                         End If
 
@@ -142,14 +141,14 @@ Public Class cIO
             End If
             tIO(index) = ReadTable()
             ' The tag column starts as DBNull, which CheckExit reads as unmapped.
-            tIO(index).Columns.Add("TagMovicon", System.Type.GetType("System.String"))
+            tIO(index).Columns.Add("TagMovicon", GetType(String))
         Next
     End Sub
-    Private Function GetMaccLogicaConteggio(ByVal IDMAC As Integer) As Integer
+    Private Function GetMaccLogicaConteggio(ByVal IDMacchina As Integer) As Integer
 
         For index = 0 To StartClass.macchList.Count - 1
             Dim maccSett As MaccSettings = StartClass.macchList.Item(index)
-            If maccSett.ID = IDMAC Then
+            If maccSett.ID = IDMacchina Then
                 Return StartClass.macchList.Item(index).LogicaConteggio
             End If
         Next

@@ -133,7 +133,7 @@ Public Class cRelMac
     ''' </summary>
     Public Function Saved() As Boolean
         If Not tRel Is Nothing Then
-            For Each r As Object In tRel.Rows
+            For Each r As DataRow In tRel.Rows
                 If r.RowState <> DataRowState.Unchanged Then Return False
             Next
         End If

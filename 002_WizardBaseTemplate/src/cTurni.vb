@@ -253,7 +253,7 @@ Public Class cTurni
     ''' </summary>
     Public Function Saved() As Boolean
         If Not tTurni Is Nothing Then
-            For Each r As Object In tTurni.Rows
+            For Each r As DataRow In tTurni.Rows
                 If r.RowState <> DataRowState.Unchanged Then Return False
             Next
         End If

@@ -20,7 +20,7 @@ Public Class dlgCreazioneTurni
         Me.Close()
     End Sub
 
-    Private Sub cmbAllarmiMacc_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbNumTurni.SelectedIndexChanged
+    Private Sub cmbNumTurni_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbNumTurni.SelectedIndexChanged
         If dgNumTurni.Rows.Count <> 0 Then
             If MsgBox(GetCaption("msgAnnullareDati"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, GetCaption("msgAttenzione")) = MsgBoxResult.Yes Then
                 RiempiGrid()

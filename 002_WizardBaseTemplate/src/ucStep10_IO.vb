@@ -35,20 +35,20 @@ Public Class ucStep10_IO
     End Function
 
     Public Function ExitAction() As Integer Implements IWizardUserControl.ExitAction
-        Dim IdxExp As Integer
+        Dim IdxMacErr As Integer
         Dim Msg As String
         Dim MsgID As Integer
 
         ' CheckExit returns 0 when every machine passes; otherwise it returns a message number and
-        ' sets IdxExp to the list index of the machine at fault. For example, 3 reads caption
+        ' sets IdxMacErr to the list index of the machine at fault. For example, 3 reads caption
         ' msgIOExitErr3.
-        MsgID = _IO.CheckExit(cmbIOMacc.Items.Count, IdxExp)
+        MsgID = _IO.CheckExit(cmbIOMacc.Items.Count, IdxMacErr)
 
         If MsgID > 0 Then
             Msg = GetCaption("msgIOExitErr" & Trim(MsgID.ToString))
-            Dim ML As DataRowView = CType(cmbIOMacc.Items(IdxExp), DataRowView)
+            Dim rv As DataRowView = CType(cmbIOMacc.Items(IdxMacErr), DataRowView)
 
-            Msg &= ML("Descrizione")
+            Msg &= rv("Descrizione")
             MsgBox(Msg, MsgBoxStyle.Exclamation)
         End If
 
@@ -101,7 +101,7 @@ Public Class ucStep10_IO
 
 #Region "UserControl Events"
 
-    Private Sub ucStep3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ucStep10_IO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
 
     End Sub
@@ -130,7 +130,7 @@ Public Class ucStep10_IO
 
     End Sub
 
-    Private Sub cmdIOCarica_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdIOCarica.Click
+    Private Sub cmdIOCarica_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdIOCarica.Click
         ' Refills the list under the guard and sizes the tables to it, as on entering the page.
         Call LoadIO()
         _IO.CreateIOList()
@@ -173,7 +173,7 @@ Public Class ucStep10_IO
 
     End Sub
 
-    Private Sub cmdIOAnnulla_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdIOAnnulla.Click
+    Private Sub cmdIOAnnulla_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdIOAnnulla.Click
         ' After the pending changes are rejected, the IO list is rebuilt before the current
         ' machine's grid is redrawn.
         _IO.RejectChanges(cmbIOMacc.Items.Count)

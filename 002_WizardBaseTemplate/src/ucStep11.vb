@@ -137,7 +137,7 @@ Public Class ucStep11
     ''' deployReport changes only when the box is toggled. Load does not reset it, so an untouched
     ''' box leaves whatever value projectSettings already holds.
     ''' </summary>
-    Private Sub CheckBox1_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxDeplyReport.CheckedChanged
+    Private Sub CheckBoxDeplyReport_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxDeplyReport.CheckedChanged
         Dim cb As CheckBox = TryCast(sender, CheckBox)
 
         If cb Is Nothing Then

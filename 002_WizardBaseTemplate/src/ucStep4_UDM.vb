@@ -83,7 +83,7 @@ Public Class ucStep4_UDM
         End Get
     End Property
 
-    Private Sub ucStep3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ucStep4_UDM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
     End Sub
 

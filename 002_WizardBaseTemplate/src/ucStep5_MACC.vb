@@ -92,7 +92,7 @@ Public Class ucStep5_MACC
         LoadMACC()
     End Sub
 
-    Private Sub cmdSaveMAC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSalvaMAC.Click
+    Private Sub cmdSalvaMAC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSalvaMAC.Click
         _MACC.SaveChanges()
     End Sub
 

@@ -94,7 +94,7 @@ Public Class ucStep6_RIC
 
 #End Region
 
-    Private Sub ucStep3_Load(sender As Object, e As EventArgs)
+    Private Sub ucStep6_RIC_Load(sender As Object, e As EventArgs)
 
     End Sub
 
@@ -108,10 +108,10 @@ Public Class ucStep6_RIC
     End Sub
 
     Private Sub cmdDuplicaRIC_Click(sender As Object, e As EventArgs) Handles cmdDuplicaRIC.Click
-        Dim DifferentValue As String = _RIC.CloneRow(Me.dgRicette)
+        Dim warningMsg As String = _RIC.CloneRow(Me.dgRicette)
         ' An empty string from CloneRow means there is nothing to report.
-        If DifferentValue <> "" Then
-            MsgBox(DifferentValue)
+        If warningMsg <> "" Then
+            MsgBox(warningMsg)
         End If
     End Sub
 

@@ -18,7 +18,7 @@ Public Class ucStep7_REL
 
     Public Function EnterAction() As Integer Implements IWizardUserControl.EnterAction
         ' Carica le risorse nella combo
-        LoadRIC()
+        LoadREL()
 
         Dim MainCaption As String
         MainCaption = SetCaptions(Me)
@@ -84,11 +84,11 @@ Public Class ucStep7_REL
     End Property
 
 
-    Private Sub ucStep3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ucStep7_REL_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     End Sub
 
 
-    Private Sub LoadRIC()
+    Private Sub LoadREL()
 
         FillCombo(cmbMacc, "tPrRisorsa", "Descrizione", "ID", "Macchina")
 

@@ -122,7 +122,7 @@ Public Class ucStep8_ALM
 
 #Region " Event Handlers "
 
-    Private Sub ucStep3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ucStep8_ALM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
     End Sub
 

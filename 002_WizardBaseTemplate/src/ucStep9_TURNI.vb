@@ -181,8 +181,8 @@ Public Class ucStep9_TURNI
     ''' </summary>
     Private Sub dgTurni_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgTurni.CellValidating
         Dim goNext As Boolean = False
-        Dim checkDate As Date
-        Dim val As Date
+        Dim oraInizio As Date
+        Dim oraFine As Date
         Dim durata As TimeSpan
         Dim durMM As Integer
 
@@ -204,47 +204,46 @@ Public Class ucStep9_TURNI
                     e.Cancel = True
                 Else
                     If e.ColumnIndex = 9 Then
-                        ' When the start is edited, the stored end time becomes val and the typed
-                        ' start becomes checkDate. The other branch does the reverse, so checkDate
-                        ' is always the start and val always the end.
+                        ' When the start is edited, the stored end time becomes oraFine and the
+                        ' typed start oraInizio. The other branch does the reverse.
                         If dgTurni.Rows(e.RowIndex).Cells("OraFine").Value Is System.DBNull.Value = False Then
-                            val = dgTurni.Rows(e.RowIndex).Cells("OraFine").Value
+                            oraFine = dgTurni.Rows(e.RowIndex).Cells("OraFine").Value
                             ' Reduced to its time of day so the stored value and the typed one
                             ' share the same date part before they are compared.
-                            val = val.TimeOfDay.ToString
+                            oraFine = oraFine.TimeOfDay.ToString
                             goNext = True
                         End If
-                        checkDate = testoOrario
+                        oraInizio = testoOrario
                     Else
                         If dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value Is System.DBNull.Value = False Then
-                            checkDate = dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value
-                            checkDate = checkDate.TimeOfDay.ToString
+                            oraInizio = dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value
+                            oraInizio = oraInizio.TimeOfDay.ToString
                             goNext = True
                         End If
-                        val = testoOrario
+                        oraFine = testoOrario
                     End If
 
 
                     If goNext = True Then
                         ' End after start means the shift stays within one day, e.g. 06:00 to
                         ' 14:00 gives 480 minutes and EndsNextDay = 0.
-                        If val > checkDate Then
-                            durata = val.Subtract(checkDate)
+                        If oraFine > oraInizio Then
+                            durata = oraFine.Subtract(oraInizio)
                             durMM = durata.Hours * 60 + durata.Minutes
                             dgTurni.Rows(e.RowIndex).Cells("DurationMin").Value = durMM
-                            dgTurni.Rows(e.RowIndex).Cells("HHStart").Value = checkDate.Hour
-                            dgTurni.Rows(e.RowIndex).Cells("MMStart").Value = checkDate.Minute
+                            dgTurni.Rows(e.RowIndex).Cells("HHStart").Value = oraInizio.Hour
+                            dgTurni.Rows(e.RowIndex).Cells("MMStart").Value = oraInizio.Minute
                             dgTurni.Rows(e.RowIndex).Cells("EndsNextDay").Value = 0
                         Else
                             ' An end not after the start is taken as the next day, e.g. 22:00 to
                             ' 06:00 becomes 06:00 + 1 day, giving 480 minutes and EndsNextDay = 1.
-                            val = val.AddDays(1)
-                            durata = val.Subtract(checkDate)
+                            oraFine = oraFine.AddDays(1)
+                            durata = oraFine.Subtract(oraInizio)
                             ' An end equal to the start is a whole day, 1440 minutes.
                             durMM = durata.TotalMinutes
                             dgTurni.Rows(e.RowIndex).Cells("DurationMin").Value = durMM
-                            dgTurni.Rows(e.RowIndex).Cells("HHStart").Value = checkDate.Hour
-                            dgTurni.Rows(e.RowIndex).Cells("MMStart").Value = checkDate.Minute
+                            dgTurni.Rows(e.RowIndex).Cells("HHStart").Value = oraInizio.Hour
+                            dgTurni.Rows(e.RowIndex).Cells("MMStart").Value = oraInizio.Minute
                             dgTurni.Rows(e.RowIndex).Cells("EndsNextDay").Value = 1
                         End If
                     End If

@@ -77,10 +77,7 @@ Public Class ucStepTemplate
 
 #End Region
 
-    ''' <summary>
-    ''' Despite its name, Handles MyBase.Load binds this handler to this control's own Load event.
-    ''' </summary>
-    Private Sub ucStep3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ucStepTemplate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 
