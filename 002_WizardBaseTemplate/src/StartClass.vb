@@ -95,7 +95,6 @@ Public Class StartClass
         Dim myController As WizardController = New WizardController
 
         Dim myDialog As New WizardFormBase(GetXmlMessage("Wizard Configurazione OEE"))
-        myController = New WizardController
         myController.SetDialog(myDialog)
 
         ' Pages run in the order they are added. Only ucStep1, ucStep2 and ucStep11 receive the
@@ -163,12 +162,12 @@ Public Class StartClass
             ' numeric. Every Variable/Name must therefore carry a numeric Type.
             nType = xmlVar.GetAttribute("Type")
             sStruct = xmlVar.GetAttribute("StructType")
-            If nType = 11 Then
+            If nType = Enumerations.eVariableType.enum_VAR_TYPE_STRUCT Then
                 If (sStruct <> "_SysVar_") And (sStruct <> "OEE_Machine") Then
 
                     If bExpandStruct Then
                         '-- Expand
-                        xmlStructNode = xmlStructure.SelectSingleNode("Structure/Name[. = '" & xmlVar.GetAttribute("StructType") & "']")
+                        xmlStructNode = xmlStructure.SelectSingleNode("Structure/Name[. = '" & sStruct & "']")
                         If Not xmlStructNode Is Nothing Then
                             xmlVarStructure = xmlStructNode.ParentNode
                             xmlMembers = xmlVarStructure.SelectNodes("MemberList/Member/Name")
@@ -993,11 +992,11 @@ Public Class StartClass
         Dim fsTemplate As FileInfo
         Dim ret As Boolean = False
         Dim filename As String = "SysVar.xml"
-        Dim AppPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, filename)
+        Dim sysVarPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, filename)
         Dim xmlImportStruct, xmlStructure, xmlStructureList As XmlElement
         Dim xmlSysVarDoc As New XmlDocument
 
-        fsTemplate = New FileInfo(AppPath)
+        fsTemplate = New FileInfo(sysVarPath)
         Try
             If Not fsTemplate.Exists Then
                 MsgBox(GetXmlMessage("File SysVar.xml non trovato! Impossibile creare la struttura _SysVar_"), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Wizard OEE")
@@ -1045,10 +1044,10 @@ Public Class StartClass
         Dim dataLoggerName As String
         Dim fDataloggerDb As FileInfo
         Dim dr As DataRow
-        Dim x As MaccPropertie
-        Dim s As SubstitutionItem
-        Dim apotIndex As Integer
-        Dim apotStr As String
+        Dim maccProp As MaccPropertie
+        Dim subst As SubstitutionItem
+        Dim neighbourIndex As Integer
+        Dim neighbourName As String
 
         Try
 
@@ -1067,97 +1066,97 @@ Public Class StartClass
                 'popola il dizionario delle sostituzioni
                 For i = 0 To macchList.Count - 1
 
-                    x = New MaccPropertie(macchList(i).NomeValidato)
+                    maccProp = New MaccPropertie(macchList(i).NomeValidato)
 
                     ' With a single machine, previous and next both point to the machine itself.
                     If macchList.Count = 1 Then
-                        apotStr = "OEE_" & macchList(0).NomeValidato
-                        s = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, apotStr)
-                        x.substitutionList.Add(s)
-                        s = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, apotStr)
-                        x.substitutionList.Add(s)
+                        neighbourName = "OEE_" & macchList(0).NomeValidato
+                        subst = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, neighbourName)
+                        maccProp.substitutionList.Add(subst)
+                        subst = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, neighbourName)
+                        maccProp.substitutionList.Add(subst)
                     Else
                         ' The neighbours wrap around. With three machines, index 0 gets index 2 as
                         ' previous and index 2 gets index 0 as next. IIf evaluates both branches,
                         ' which is harmless here because both are plain integers.
-                        apotIndex = IIf(i - 1 < 0, macchList.Count - 1, i - 1)
-                        apotStr = "OEE_" & macchList(apotIndex).NomeValidato
-                        s = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, apotStr)
-                        x.substitutionList.Add(s)
-                        apotIndex = IIf(i + 1 >= macchList.Count, 0, i + 1)
-                        apotStr = "OEE_" & macchList(apotIndex).NomeValidato
-                        s = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, apotStr)
-                        x.substitutionList.Add(s)
+                        neighbourIndex = IIf(i - 1 < 0, macchList.Count - 1, i - 1)
+                        neighbourName = "OEE_" & macchList(neighbourIndex).NomeValidato
+                        subst = New SubstitutionItem(varmrk & "SynopticPrev" & varmrk, neighbourName)
+                        maccProp.substitutionList.Add(subst)
+                        neighbourIndex = IIf(i + 1 >= macchList.Count, 0, i + 1)
+                        neighbourName = "OEE_" & macchList(neighbourIndex).NomeValidato
+                        subst = New SubstitutionItem(varmrk & "SynopticNext" & varmrk, neighbourName)
+                        maccProp.substitutionList.Add(subst)
                     End If
 
 
                     ' Each marker such as "@IDResource@" maps to "<oeeName>:ID". The colon is the
                     ' same member separator that GetVariableList uses by default.
-                    s = New SubstitutionItem(varmrk & "IDResource" & varmrk, x.oeeName & ":ID")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "MachineName" & varmrk, x.oeeName & ":MachineName")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "ProdStatus" & varmrk, x.oeeName & ":ProdStatus")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "CommStatus" & varmrk, x.oeeName & ":CommStatus")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "IDResource" & varmrk, maccProp.oeeName & ":ID")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "MachineName" & varmrk, maccProp.oeeName & ":MachineName")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "ProdStatus" & varmrk, maccProp.oeeName & ":ProdStatus")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "CommStatus" & varmrk, maccProp.oeeName & ":CommStatus")
+                    maccProp.substitutionList.Add(subst)
 
-                    s = New SubstitutionItem(varmrk & "OEE_Availability" & varmrk, x.oeeName & ":OEE_Availability")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Performance" & varmrk, x.oeeName & ":OEE_Performance")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Quality" & varmrk, x.oeeName & ":OEE_Quality")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Value" & varmrk, x.oeeName & ":OEE_Value")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Availability" & varmrk, maccProp.oeeName & ":OEE_Availability")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Performance" & varmrk, maccProp.oeeName & ":OEE_Performance")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Quality" & varmrk, maccProp.oeeName & ":OEE_Quality")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Value" & varmrk, maccProp.oeeName & ":OEE_Value")
+                    maccProp.substitutionList.Add(subst)
 
-                    s = New SubstitutionItem(varmrk & "OEE_Date" & varmrk, x.oeeName & ":OEE_Date")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Shift" & varmrk, x.oeeName & ":OEE_Shift")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_DateUpdate" & varmrk, x.oeeName & ":OEE_DateUpdate")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Resource" & varmrk, x.oeeName & ":OEE_Resource")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_RecipeCode" & varmrk, x.oeeName & ":OEE_RecipeCode")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_RecipeDescription" & varmrk, x.oeeName & ":OEE_RecipeDescription")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Date" & varmrk, maccProp.oeeName & ":OEE_Date")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Shift" & varmrk, maccProp.oeeName & ":OEE_Shift")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_DateUpdate" & varmrk, maccProp.oeeName & ":OEE_DateUpdate")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Resource" & varmrk, maccProp.oeeName & ":OEE_Resource")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_RecipeCode" & varmrk, maccProp.oeeName & ":OEE_RecipeCode")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_RecipeDescription" & varmrk, maccProp.oeeName & ":OEE_RecipeDescription")
+                    maccProp.substitutionList.Add(subst)
 
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_min" & varmrk, x.oeeName & ":OEE_Pieces_min")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_gross" & varmrk, x.oeeName & ":OEE_Pieces_gross")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_good" & varmrk, x.oeeName & ":OEE_Pieces_good")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_scrap" & varmrk, x.oeeName & ":OEE_Pieces_scrap")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_min" & varmrk, maccProp.oeeName & ":OEE_Pieces_min")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_gross" & varmrk, maccProp.oeeName & ":OEE_Pieces_gross")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_good" & varmrk, maccProp.oeeName & ":OEE_Pieces_good")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_scrap" & varmrk, maccProp.oeeName & ":OEE_Pieces_scrap")
+                    maccProp.substitutionList.Add(subst)
 
-                    s = New SubstitutionItem(varmrk & "OEE_Time_tot" & varmrk, x.oeeName & ":OEE_Time_tot")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Time_avail" & varmrk, x.oeeName & ":OEE_Time_avail")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Time_run" & varmrk, x.oeeName & ":OEE_Time_run")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Time_stop_prod" & varmrk, x.oeeName & ":OEE_Time_stop_prod")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Time_stop_no_prod" & varmrk, x.oeeName & ":OEE_Time_stop_no_prod")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Time_tot" & varmrk, maccProp.oeeName & ":OEE_Time_tot")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Time_avail" & varmrk, maccProp.oeeName & ":OEE_Time_avail")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Time_run" & varmrk, maccProp.oeeName & ":OEE_Time_run")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Time_stop_prod" & varmrk, maccProp.oeeName & ":OEE_Time_stop_prod")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Time_stop_no_prod" & varmrk, maccProp.oeeName & ":OEE_Time_stop_no_prod")
+                    maccProp.substitutionList.Add(subst)
 
 
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_theoretical" & varmrk, x.oeeName & ":OEE_Pieces_theoretical")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_IdealRunRate" & varmrk, x.oeeName & ":OEE_IdealRunRate")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_ActualRunRate" & varmrk, x.oeeName & ":OEE_ActualRunRate")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_theoretical" & varmrk, maccProp.oeeName & ":OEE_Pieces_theoretical")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_IdealRunRate" & varmrk, maccProp.oeeName & ":OEE_IdealRunRate")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_ActualRunRate" & varmrk, maccProp.oeeName & ":OEE_ActualRunRate")
+                    maccProp.substitutionList.Add(subst)
 
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_gross_multIN" & varmrk, x.oeeName & ":OEE_Pieces_gross_multIN")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_good_multOUT" & varmrk, x.oeeName & ":OEE_Pieces_good_multOUT")
-                    x.substitutionList.Add(s)
-                    s = New SubstitutionItem(varmrk & "OEE_Pieces_scrap_multOUT" & varmrk, x.oeeName & ":OEE_Pieces_scrap_multOUT")
-                    x.substitutionList.Add(s)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_gross_multIN" & varmrk, maccProp.oeeName & ":OEE_Pieces_gross_multIN")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_good_multOUT" & varmrk, maccProp.oeeName & ":OEE_Pieces_good_multOUT")
+                    maccProp.substitutionList.Add(subst)
+                    subst = New SubstitutionItem(varmrk & "OEE_Pieces_scrap_multOUT" & varmrk, maccProp.oeeName & ":OEE_Pieces_scrap_multOUT")
+                    maccProp.substitutionList.Add(subst)
 
                     '-- mappa la tabella dei tag esistenti sui campi della tabella nel dizionario sostituzioni per i sinottici
                     For Each dr In IOTable(i).Rows
@@ -1166,15 +1165,15 @@ Public Class StartClass
                         ' name as a fixed marker, the fixed replacement has already consumed the
                         ' marker and the user's tag is never used.
                         If dr.Item("TagMovicon").ToString.Trim <> "" Then
-                            s = New SubstitutionItem(varmrk & dr.Item("NomeCampo").ToString.Trim & varmrk, dr.Item("TagMovicon").ToString.Trim)
-                            x.substitutionList.Add(s)
+                            subst = New SubstitutionItem(varmrk & dr.Item("NomeCampo").ToString.Trim & varmrk, dr.Item("TagMovicon").ToString.Trim)
+                            maccProp.substitutionList.Add(subst)
                         End If
                     Next
                     'aggiunge la macchina alla lista delle macchine per i sinottici
                     If maccListProperties Is Nothing Then
                         maccListProperties = New List(Of MaccPropertie)
                     End If
-                    maccListProperties.Add(x)
+                    maccListProperties.Add(maccProp)
                 Next
                 For i = 0 To macchList.Count - 1
 
@@ -1348,12 +1347,12 @@ Public Class StartClass
                                       ByVal sCol As String, _
                                       ByVal sVar As String)
 
-        Dim xmlCol, xmlParent, xmlRecipe, xmlList, xmlColList As XmlElement
+        Dim xmlCol, xmlName, xmlRecipe, xmlList, xmlRecipeList As XmlElement
         Dim xmlText As XmlText
-        xmlColList = xDoc.SelectSingleNode("DLAndRecipe/DLRecipeList")
+        xmlRecipeList = xDoc.SelectSingleNode("DLAndRecipe/DLRecipeList")
 
         '-- cerca il datalogger
-        xmlRecipe = xmlColList.SelectSingleNode("DLRecipe[Name = """ & sDlr & """]")
+        xmlRecipe = xmlRecipeList.SelectSingleNode("DLRecipe[Name = """ & sDlr & """]")
         If xmlRecipe IsNot Nothing Then
             xmlList = xmlRecipe.SelectSingleNode("ColumnList")
 
@@ -1361,21 +1360,21 @@ Public Class StartClass
             xmlCol = xDoc.CreateElement("Column")
             xmlList.AppendChild(xmlCol)
 
-            xmlParent = xDoc.CreateElement("Name")
-            xmlCol.AppendChild(xmlParent)
+            xmlName = xDoc.CreateElement("Name")
+            xmlCol.AppendChild(xmlName)
             xmlText = xDoc.CreateTextNode("text")
             xmlText.Value = sCol
-            xmlParent.AppendChild(xmlText)
-            xmlParent.SetAttribute("Variable", sVar)
-            xmlParent.SetAttribute("TempVar", "")
-            xmlParent.SetAttribute("Type", "0")
-            xmlParent.SetAttribute("RecipeIndex", "0")
-            xmlParent.SetAttribute("AddQualityCol", "0")
-            xmlParent.SetAttribute("QualityColName", "")
-            xmlParent.SetAttribute("AddTimeStampCol", "0")
-            xmlParent.SetAttribute("TimeStampColName", "")
-            xmlParent.SetAttribute("AddNumUpdatesCol", "0")
-            xmlParent.SetAttribute("NumUpdatesColName", "")
+            xmlName.AppendChild(xmlText)
+            xmlName.SetAttribute("Variable", sVar)
+            xmlName.SetAttribute("TempVar", "")
+            xmlName.SetAttribute("Type", "0")
+            xmlName.SetAttribute("RecipeIndex", "0")
+            xmlName.SetAttribute("AddQualityCol", "0")
+            xmlName.SetAttribute("QualityColName", "")
+            xmlName.SetAttribute("AddTimeStampCol", "0")
+            xmlName.SetAttribute("TimeStampColName", "")
+            xmlName.SetAttribute("AddNumUpdatesCol", "0")
+            xmlName.SetAttribute("NumUpdatesColName", "")
 
         End If
 
@@ -1388,45 +1387,45 @@ Public Class StartClass
     ''' exception returns False, and the file may be left unsaved.
     ''' </summary>
     Public Shared Function CreaModifica_Utente(ByVal username As String, ByVal pwd As String) As Boolean
-        Dim usrpwdDoc As New XmlDocument
+        Dim projectDoc As New XmlDocument
         Try
 
             '-- Carica il file di progetto
-            usrpwdDoc.Load(projectSettings.ProjectFileInfoObj.FullName)
+            projectDoc.Load(projectSettings.ProjectFileInfoObj.FullName)
 
             '-- Cerca la utenza
-            If UsrUserEsiste(username, usrpwdDoc) Then
+            If UsrUserEsiste(username, projectDoc) Then
 
                 '-- Assegna la password
-                UsrUserSetPassword(username, pwd, usrpwdDoc)
-                usrpwdDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
+                UsrUserSetPassword(username, pwd, projectDoc)
+                projectDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
 
                 '-- Rilascia memoria
-                usrpwdDoc = Nothing
+                projectDoc = Nothing
 
                 Return True
 
             End If
 
             '-- Se non esiste crea la utenza
-            If UsrGroupEsiste("OEE", usrpwdDoc) Then
+            If UsrGroupEsiste("OEE", projectDoc) Then
                 '-- Se il gruppo esiste aggiunge utenza
-                UsrUserAddNew(username, pwd, "OEE", usrpwdDoc)
-                usrpwdDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
+                UsrUserAddNew(username, pwd, "OEE", projectDoc)
+                projectDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
 
                 '-- Rilascia memoria
-                usrpwdDoc = Nothing
+                projectDoc = Nothing
 
                 Return True
 
             Else
                 '-- Aggiunge il gruppo e utenza
-                UsrGroupAddNew("OEE", usrpwdDoc)
-                UsrUserAddNew(username, pwd, "OEE", usrpwdDoc)
-                usrpwdDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
+                UsrGroupAddNew("OEE", projectDoc)
+                UsrUserAddNew(username, pwd, "OEE", projectDoc)
+                projectDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
 
                 '-- Rilascia memoria
-                usrpwdDoc = Nothing
+                projectDoc = Nothing
 
                 Return True
 
@@ -1434,7 +1433,7 @@ Public Class StartClass
 
         Catch ex As Exception
             '-- Rilascia memoria
-            usrpwdDoc = Nothing
+            projectDoc = Nothing
 
             Return False
         End Try
@@ -1606,14 +1605,14 @@ Public Class StartClass
     End Function
 
     Public Shared Function SetStartUpCommand() As Boolean
-        Dim usrpwdDoc As New XmlDocument
+        Dim projectDoc As New XmlDocument
         Dim lastCommand As Integer = -1
 
         Try
             Dim ret As Boolean = False
             '-- Carica il file di progetto
-            usrpwdDoc.Load(projectSettings.ProjectFileInfoObj.FullName)
-            Dim xmlPar As XmlElement = usrpwdDoc.SelectSingleNode("ProjectSettings/StartupCommands")
+            projectDoc.Load(projectSettings.ProjectFileInfoObj.FullName)
+            Dim xmlPar As XmlElement = projectDoc.SelectSingleNode("ProjectSettings/StartupCommands")
 
             '--find last command
             Dim attOrig As XmlAttribute
@@ -1638,15 +1637,15 @@ Public Class StartClass
                 ' that already has the computed name.
                 xmlPar.SetAttribute("n" & (lastCommand + 1), My.Resources.movicon_StringCommand)
             End If
-            usrpwdDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
+            projectDoc.Save(projectSettings.ProjectFileInfoObj.FullName)
 
             '-- Rilascia memoria
-            usrpwdDoc = Nothing
+            projectDoc = Nothing
 
             Return True
         Catch ex As Exception
             '-- Rilascia memoria
-            usrpwdDoc = Nothing
+            projectDoc = Nothing
             Return False
         End Try
     End Function
@@ -1706,11 +1705,7 @@ Public Class StartClass
     ''' too. Different inputs can collide: "A-1" and "A 1" both give "A_1".
     ''' </summary>
     Public Shared Function ValidateString(ByVal str As String) As String
-        Dim retStr As String = ""
-
-        retStr = Regex.Replace(str.Trim, "[^0-9a-zA-Z]+", "_", RegexOptions.IgnoreCase)
-
-        Return retStr
+        Return Regex.Replace(str.Trim, "[^0-9a-zA-Z]+", "_", RegexOptions.IgnoreCase)
     End Function
 
     ''' <summary>
@@ -1733,14 +1728,11 @@ Public Class StartClass
     Public Shared Function CreaSinottico() As List(Of String)
         Dim ListSynoptic As New List(Of String)
         Dim filename As String
-        Dim fs As FileStream
         Dim fsSinottico As FileInfo
         Dim sinString As String = ""
         Dim commonButtonString As String = ""
         Dim oeeResourceDir As String
         Dim flgwrite As Boolean = False
-
-        fs = Nothing
 
         '-- Solo se incluso in progetto, altrimenti non fare nulla
         If 1 < projectSettings.tipoSinottico Then
@@ -1757,7 +1749,7 @@ Public Class StartClass
 
             ' sinString is reloaded from the template for each machine, so one machine's
             ' replacements never carry into the next.
-            For Each Obj As MaccPropertie In maccListProperties
+            For Each maccProp As MaccPropertie In maccListProperties
                 Select Case projectSettings.tipoSinottico
                     Case 2
                         sinString = CheckExternalPlaceHolder("OEE_Placeholder_16x9.movscr")
@@ -1772,12 +1764,12 @@ Public Class StartClass
 
                 End Select
                 If sinString <> "" Then
-                    For Each subst As SubstitutionItem In Obj.substitutionList
+                    For Each subst As SubstitutionItem In maccProp.substitutionList
                         ' String.Replace is ordinal and replaces every occurrence. Markers with no
                         ' entry in the list stay in the output as they are.
                         sinString = sinString.Replace(subst.marker, subst.varname)
                     Next
-                    filename = IO.Path.Combine(oeeResourceDir, Obj.oeeName & ".movscr")
+                    filename = IO.Path.Combine(oeeResourceDir, maccProp.oeeName & ".movscr")
                     fsSinottico = New FileInfo(filename)
                     flgwrite = False
 
@@ -1798,7 +1790,7 @@ Public Class StartClass
 
                             Using sw As New StreamWriter(filename)
                                 sw.Write(sinString)
-                                ListSynoptic.Add(Obj.oeeName & ".movscr")
+                                ListSynoptic.Add(maccProp.oeeName & ".movscr")
                             End Using
                         Catch ex As Exception
                             MsgBox(GetXmlMessage("Creazione sinottico -> Eccezione: ") & ex.Message, vbOKOnly, "Wizard OEE")
@@ -1825,7 +1817,7 @@ Public Class StartClass
             If commonButtonString <> "" Then
                 '-- Estrae dal file Movicon la prima macchina da associare come sinottico StartUp
                 Dim mpr As XmlDocument = New XmlDocument
-                Dim projProxy As String = ""
+                Dim startupSynoptic As String = ""
                 Dim actualSubstitution As SubstitutionItem
 
                 Try
@@ -1836,13 +1828,13 @@ Public Class StartClass
                     ' An existing StartupSynoptic is kept. Only an empty one is set to the first
                     ' machine's screen and saved. If the project fails to load, @SynopticHome@ is
                     ' replaced with an empty string.
-                    projProxy = xmlTop.GetAttribute("StartupSynoptic")
-                    If projProxy = "" Then
+                    startupSynoptic = xmlTop.GetAttribute("StartupSynoptic")
+                    If startupSynoptic = "" Then
                         If maccListProperties.Count > 0 Then
                             '-- Imposta il valore di default al primo synoptico della lista.
-                            projProxy = maccListProperties(0).oeeName
+                            startupSynoptic = maccListProperties(0).oeeName
 
-                            xmlTop.SetAttribute("StartupSynoptic", projProxy)
+                            xmlTop.SetAttribute("StartupSynoptic", startupSynoptic)
                             mpr.Save(projectSettings.ProjectFileInfoObj.FullName)
 
                         End If
@@ -1851,13 +1843,13 @@ Public Class StartClass
 
                 Catch ex As Exception
                     mpr = Nothing
-                    projProxy = ""
+                    startupSynoptic = ""
                 End Try
 
                 ' Appended on each call. After repeated calls the list holds several
                 ' @SynopticHome@ entries, and the first one does the replacement because
                 ' String.Replace leaves nothing for the later ones.
-                actualSubstitution = New SubstitutionItem("@SynopticHome@", projProxy)
+                actualSubstitution = New SubstitutionItem("@SynopticHome@", startupSynoptic)
                 If CommonSubstitutionlist Is Nothing Then
                     CommonSubstitutionlist = New List(Of SubstitutionItem)
                 End If
@@ -1916,10 +1908,8 @@ Public Class StartClass
         Dim RecDB As String
         Dim fDataloggerDb As FileInfo
         Dim doc As New XmlDocument
-        Dim MAC_ID = ""
+        Dim dataLoggerName = ""
         Dim fieldId As String = ""
-        Dim xMaccPropVar1 As String
-        Dim xMaccPropVar2 As String
         Dim xmlQuery As String
         Dim tempMacc As MaccSettings
 
@@ -1930,7 +1920,7 @@ Public Class StartClass
         For i = 0 To macchList.Count - 1
             tempMacc = macchList(i)
 
-            MAC_ID = "OEE_" & tempMacc.NomeValidato
+            dataLoggerName = "OEE_" & tempMacc.NomeValidato
 
 
             '-- Aggiorno lista RTDB
@@ -1941,16 +1931,14 @@ Public Class StartClass
                 For Each rowio In IOTable(i).Rows
                     Try
                         fieldId = rowio.Item("NomeCampo").ToString.Trim
-                        ' For example, MAC_ID "OEE_Press1" and field "Speed" give
+                        ' For example, dataLoggerName "OEE_Press1" and field "Speed" give
                         ' DLAndRecipe/DLRecipeList/DLRecipe[Name="OEE_Press1"]/ColumnList/Column[Name="Speed"]/Name.
-                        xmlQuery = "DLAndRecipe/DLRecipeList/DLRecipe[Name=""" & MAC_ID & """]/ColumnList/Column[Name=""" & fieldId & """]/Name"
+                        xmlQuery = "DLAndRecipe/DLRecipeList/DLRecipe[Name=""" & dataLoggerName & """]/ColumnList/Column[Name=""" & fieldId & """]/Name"
                         nodo = doc.SelectSingleNode(xmlQuery)
                         If Not nodo Is Nothing Then
-                            xMaccPropVar2 = nodo.GetAttribute("Variable")
-                            rowio.Item("TagMovicon") = xMaccPropVar2
+                            rowio.Item("TagMovicon") = nodo.GetAttribute("Variable")
                         End If
                     Catch ex As Exception
-                        xMaccPropVar1 = ex.Message
                     End Try
                 Next
             End If
@@ -1972,7 +1960,7 @@ Public Class StartClass
         Dim ReportsDir As DirectoryInfo
         Dim ReportsPrgDir As DirectoryInfo
         Dim sStream As FileStream = Nothing
-        Dim ReportsPubblished As Boolean = False
+        Dim reportsPublished As Boolean = False
         Dim deployCmd As String = ""
         Dim vsName As String = ""
         Dim vsVers As String = ""
@@ -2021,24 +2009,24 @@ Public Class StartClass
         '-- Trova l'ubicazione di Visual Studio dal Registry
         Dim sSubkey As String
         sSubkey = String.Format("SOFTWARE\\Microsoft\\VisualStudio\\{0}", vsName)
-        Dim sSubkeyOpen As String = ""
+        Dim devenvPath As String = ""
         Dim regKey = My.Computer.Registry.LocalMachine.OpenSubKey(sSubkey)
         If Not regKey Is Nothing Then
-            sSubkeyOpen = regKey.GetValue("InstallDir")
+            devenvPath = regKey.GetValue("InstallDir")
 
         End If
 
-        ' When the registry key is missing, sSubkeyOpen stays "" rather than Nothing. The command
+        ' When the registry key is missing, devenvPath stays "" rather than Nothing. The command
         ' is then built around a bare "devenv.exe". It stays empty only when the key exists but
         ' has no InstallDir value.
-        If Not sSubkeyOpen Is Nothing Then
-            sSubkeyOpen &= "devenv.exe"
-            projectSettings.deployExe = sSubkeyOpen
+        If Not devenvPath Is Nothing Then
+            devenvPath &= "devenv.exe"
+            projectSettings.deployExe = devenvPath
             ' InstallDir is expected to end with a path separator, because devenv.exe is appended
             ' to it directly. The command uses relative paths, so PublishReport.cmd must run with
             ' OEE_Reports as its working directory. deployExeArguments carries the absolute form
             ' of the same arguments.
-            deployCmd = """" & sSubkeyOpen & """ /deploy Release "".\Reports.sln"" /out "".\log.txt"""
+            deployCmd = """" & devenvPath & """ /deploy Release "".\Reports.sln"" /out "".\log.txt"""
         End If
 
         oeeResourceName = GetXmlMessage("OeeResources")
@@ -2192,29 +2180,29 @@ Public Class StartClass
             MsgBox(GetXmlMessage("Eccezione: ") & ex.Message, vbExclamation + vbOKOnly, "Wizard OEE")
         End Try
 
-        Return ReportsPubblished
+        Return reportsPublished
 
     End Function
 
     ''' <summary>
     ''' Deletes a folder tree, clearing attributes first because File.Delete fails on read-only
-    ''' files. sKeyCollection holds the files and sFileCollection the subfolders. Errors inside the
-    ''' loop are shown and swallowed, so EditReportSolution continues with a partly cleared folder.
+    ''' files. Errors inside the loop are shown and swallowed, so EditReportSolution continues with
+    ''' a partly cleared folder.
     ''' </summary>
     Private Shared Sub DirectoryDelete(ByVal sDirToDelete As String)
         Dim sFile As String
         Dim sDir As String
 
         ' These two calls sit outside the Try, so a missing folder throws to the caller.
-        Dim sKeyCollection() As String = IO.Directory.GetFiles(sDirToDelete)
-        Dim sFileCollection() As String = IO.Directory.GetDirectories(sDirToDelete)
+        Dim sFiles() As String = IO.Directory.GetFiles(sDirToDelete)
+        Dim sSubDirs() As String = IO.Directory.GetDirectories(sDirToDelete)
 
         Try
-            For Each sFile In sKeyCollection
+            For Each sFile In sFiles
                 IO.File.SetAttributes(sFile, IO.FileAttributes.Normal)
                 IO.File.Delete(sFile)
             Next
-            For Each sDir In sFileCollection
+            For Each sDir In sSubDirs
                 DirectoryDelete(sDir)
             Next
             IO.Directory.Delete(sDirToDelete, True)
@@ -2268,16 +2256,13 @@ Public Class StartClass
     ''' file is missing or unreadable. An empty file also returns "", which makes the caller fall
     ''' back to the embedded template.
     ''' </summary>
-    Private Shared Function CheckExternalPlaceHolder(ByVal filename) As String
+    Private Shared Function CheckExternalPlaceHolder(ByVal filename As String) As String
         Dim sinFile As New FileInfo(Path.Combine(My.Application.Info.DirectoryPath, GetXmlMessage("OeeResources") & System.IO.Path.DirectorySeparatorChar & filename))
-        Dim sinString As String
 
         If sinFile.Exists Then
             Try
                 Using objReader As New System.IO.StreamReader(sinFile.FullName)
-                    sinString = objReader.ReadToEnd
-
-                    Return sinString
+                    Return objReader.ReadToEnd
                 End Using
 
             Catch ex As Exception
