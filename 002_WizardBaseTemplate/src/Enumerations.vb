@@ -32,7 +32,7 @@ Public Module Enumerations
 
     Public Enum NavigationButtons
         NextButton
-        PreviusButton
+        PreviousButton
         CancelButton
         FinishButton
     End Enum

@@ -61,23 +61,23 @@ Public Class OdbcDsnList
     ''' only DSNs registered there.
     ''' </summary>
     Private Function GetSystemDataSourceNames() As SortedList
-        Dim DsnList As New SortedList
-        Dim _key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software")
+        Dim dsnNames As New SortedList
+        Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software")
         Dim sName As String
-        If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC")
-            If Not _key Is Nothing Then
-                _key = _key.OpenSubKey("ODBC.INI")
-                If Not _key Is Nothing Then
-                    _key = _key.OpenSubKey("ODBC Data Sources")
-                    If Not _key Is Nothing Then
+        If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC")
+            If Not regKey Is Nothing Then
+                regKey = regKey.OpenSubKey("ODBC.INI")
+                If Not regKey Is Nothing Then
+                    regKey = regKey.OpenSubKey("ODBC Data Sources")
+                    If Not regKey Is Nothing Then
                         ' Each value name is a DSN and its data is the driver name. Only drivers
                         ' whose name contains "SQL Server" (case-sensitive) are kept, for example
                         ' "SQL Server Native Client 11.0".
-                        For Each sName In _key.GetValueNames
-                            If _key.GetValue(sName).ToString().Contains("SQL Server") Then
-                                If Not DsnList.ContainsKey(sName) Then
-                                    DsnList.Add(sName, DataSourceType.System)
+                        For Each sName In regKey.GetValueNames
+                            If regKey.GetValue(sName).ToString().Contains("SQL Server") Then
+                                If Not dsnNames.ContainsKey(sName) Then
+                                    dsnNames.Add(sName, DataSourceType.System)
                                 End If
                             End If
                         Next
@@ -86,13 +86,13 @@ Public Class OdbcDsnList
             End If
         End If
 
-        ' If any subkey on the path is missing, _key is Nothing here and Close throws. The empty
+        ' If any subkey on the path is missing, regKey is Nothing here and Close throws. The empty
         ' Catch swallows that, so the result is an empty list.
         Try
-            _key.Close()
+            regKey.Close()
         Catch
         End Try
-        Return DsnList
+        Return dsnNames
     End Function
 
     ''' <summary>
@@ -100,20 +100,20 @@ Public Class OdbcDsnList
     ''' </summary>
     Private Function GetUserDataSourceNames() As SortedList
 
-        Dim DsnList As New SortedList
-        Dim _key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software")
+        Dim dsnNames As New SortedList
+        Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software")
         Dim sName As String
-        If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC")
-            If Not _key Is Nothing Then
-                _key = _key.OpenSubKey("ODBC.INI")
-                If Not _key Is Nothing Then
-                    _key = _key.OpenSubKey("ODBC Data Sources") ' Please note, there is a space between ODBC and data sources
-                    If Not _key Is Nothing Then
-                        For Each sName In _key.GetValueNames
-                            If _key.GetValue(sName).ToString().Contains("SQL Server") Then
-                                If Not DsnList.ContainsKey(sName) Then
-                                    DsnList.Add(sName, DataSourceType.User)
+        If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC")
+            If Not regKey Is Nothing Then
+                regKey = regKey.OpenSubKey("ODBC.INI")
+                If Not regKey Is Nothing Then
+                    regKey = regKey.OpenSubKey("ODBC Data Sources") ' Please note, there is a space between ODBC and data sources
+                    If Not regKey Is Nothing Then
+                        For Each sName In regKey.GetValueNames
+                            If regKey.GetValue(sName).ToString().Contains("SQL Server") Then
+                                If Not dsnNames.ContainsKey(sName) Then
+                                    dsnNames.Add(sName, DataSourceType.User)
                                 End If
                             End If
                         Next
@@ -123,10 +123,10 @@ Public Class OdbcDsnList
         End If
 
         Try
-            _key.Close()
+            regKey.Close()
         Catch
         End Try
-        Return DsnList
+        Return dsnNames
     End Function
 
     ''' <summary>
@@ -136,23 +136,23 @@ Public Class OdbcDsnList
 
         ' The user hive is read first. Because existing keys are skipped, a DSN name present in
         ' both hives stays as User.
-        Dim DsnList As New SortedList
-        Dim _key As RegistryKey
+        Dim dsnNames As New SortedList
+        Dim regKey As RegistryKey
         Dim sName_user, sName_Local As String
 
         ''FIRST LOOP ON HKEY_CURRENT_USER
-        _key = Registry.CurrentUser.OpenSubKey("Software")
-        If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC")
-            If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC.INI")
-                If Not _key Is Nothing Then
-                    _key = _key.OpenSubKey("ODBC Data Sources") ' Please note, there is a space between ODBC and data sources
-                    If Not _key Is Nothing Then
-                        For Each sName_user In _key.GetValueNames
-                            If _key.GetValue(sName_user).ToString().Contains("SQL Server") Then
-                                If Not DsnList.ContainsKey(sName_user) Then
-                                    DsnList.Add(sName_user, DataSourceType.User)
+        regKey = Registry.CurrentUser.OpenSubKey("Software")
+        If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC")
+            If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC.INI")
+                If Not regKey Is Nothing Then
+                    regKey = regKey.OpenSubKey("ODBC Data Sources") ' Please note, there is a space between ODBC and data sources
+                    If Not regKey Is Nothing Then
+                        For Each sName_user In regKey.GetValueNames
+                            If regKey.GetValue(sName_user).ToString().Contains("SQL Server") Then
+                                If Not dsnNames.ContainsKey(sName_user) Then
+                                    dsnNames.Add(sName_user, DataSourceType.User)
                                 End If
                             End If
                         Next
@@ -160,7 +160,7 @@ Public Class OdbcDsnList
                     ' Closes only the deepest key opened. This is reached only when ODBC.INI
                     ' exists.
                     Try
-                        _key.Close()
+                        regKey.Close()
                     Catch
                     End Try
                 End If
@@ -168,31 +168,31 @@ Public Class OdbcDsnList
         End If
 
         ''SECOND LOOP ON HKEY_LOCAL_MACHINE
-        _key = Registry.LocalMachine.OpenSubKey("Software")
-        If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC")
-            If Not _key Is Nothing Then
-            _key = _key.OpenSubKey("ODBC.INI")
-                If Not _key Is Nothing Then
-                    _key = _key.OpenSubKey("ODBC Data Sources")
-                    If Not _key Is Nothing Then
-                        For Each sName_Local In _key.GetValueNames
-                            If _key.GetValue(sName_Local).ToString().Contains("SQL Server") Then
-                                If Not DsnList.ContainsKey(sName_Local) Then
-                                    DsnList.Add(sName_Local, DataSourceType.System)
+        regKey = Registry.LocalMachine.OpenSubKey("Software")
+        If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC")
+            If Not regKey Is Nothing Then
+            regKey = regKey.OpenSubKey("ODBC.INI")
+                If Not regKey Is Nothing Then
+                    regKey = regKey.OpenSubKey("ODBC Data Sources")
+                    If Not regKey Is Nothing Then
+                        For Each sName_Local In regKey.GetValueNames
+                            If regKey.GetValue(sName_Local).ToString().Contains("SQL Server") Then
+                                If Not dsnNames.ContainsKey(sName_Local) Then
+                                    dsnNames.Add(sName_Local, DataSourceType.System)
                                 End If
                             End If
                         Next
                     End If
                     Try
-                        _key.Close()
+                        regKey.Close()
                     Catch
                     End Try
                 End If
             End If
         End If
 
-        Return DsnList
+        Return dsnNames
     End Function
 
     ''' <summary>

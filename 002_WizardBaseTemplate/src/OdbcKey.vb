@@ -27,11 +27,7 @@ Public Class OdbcKey
         DsnType = tipo
         ' Exist takes the result of GetParameters, which is False for an empty name, a name with
         ' no key under ODBC.INI or when reading the registry throws.
-        If GetParameters() Then
-            Exist = True
-        Else
-            Exist = False
-        End If
+        Exist = GetParameters()
     End Sub
 
     Public Sub Update()
@@ -39,22 +35,22 @@ Public Class OdbcKey
     End Sub
 
     Private Function GetParameters() As Boolean
-        Dim reg_primary As RegistryKey
-        Dim reg_secondary As RegistryKey
-        If Not DsnName = "" Then
+        Dim dsnKey As RegistryKey
+        Dim dataSourcesKey As RegistryKey
+        If DsnName <> "" Then
             ' User data sources are read under HKEY_CURRENT_USER and any other type under
             ' HKEY_LOCAL_MACHINE. Both keys are opened read-only.
             If DsnType = DataSourceType.User Then
                 'apri la cartella sotto user
-                reg_primary = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
+                dsnKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
                 ' apri la cartella secondaria
-                reg_secondary = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
-                reg_secondary = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+                dataSourcesKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+                dataSourcesKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
             Else
                 'apri la cartella sotto system
-                reg_primary = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
+                dsnKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\" & DsnName, False)
                 ' apri la cartella secondaria
-                reg_secondary = My.Computer.Registry.LocalMachine.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
+                dataSourcesKey = My.Computer.Registry.LocalMachine.OpenSubKey("Software\ODBC\ODBC.INI\ODBC Data Sources", False)
             End If
 
             ' These are reset before reading, so a value absent from the registry leaves an empty
@@ -66,34 +62,34 @@ Public Class OdbcKey
             dbDriver = ""
             Try
                 ' se la cartella primaria esiste allora
-                If Not reg_primary Is Nothing Then
+                If Not dsnKey Is Nothing Then
                     'recupera tutte le configurazioni
-                    For Each val As String In reg_primary.GetValueNames()
-                        Select Case val
+                    For Each valueName As String In dsnKey.GetValueNames()
+                        Select Case valueName
                             Case "Trusted_Connection" ' trusted connection
                                 ' Only the text YES, in any letter case, sets trusted_connection;
                                 ' any other value leaves it False.
-                                If reg_primary.GetValue(val).ToString.ToUpper = "YES" Then
+                                If dsnKey.GetValue(valueName).ToString.ToUpper = "YES" Then
                                     trusted_connection = True
                                 End If
                             Case "LastUser" ' database User
-                                dbUser = reg_primary.GetValue(val).ToString
+                                dbUser = dsnKey.GetValue(valueName).ToString
                             Case "Database" 'database name
-                                dbDatabaseName = reg_primary.GetValue(val).ToString
+                                dbDatabaseName = dsnKey.GetValue(valueName).ToString
                             Case "Server" ' Machine Name and Instance
-                                dbServerInstance = reg_primary.GetValue(val).ToString
+                                dbServerInstance = dsnKey.GetValue(valueName).ToString
                         End Select
                     Next
                 Else
                     Return False
                 End If
                 ' se la cartella secondaria esiste, allora 
-                If Not reg_secondary Is Nothing Then
+                If Not dataSourcesKey Is Nothing Then
                     ' The driver is the data of the value whose name equals DsnName in the ODBC
                     ' Data Sources list. If no name matches, dbDriver stays empty.
-                    For Each val As String In reg_secondary.GetValueNames()
-                        If val = DsnName Then
-                            dbDriver = reg_secondary.GetValue(val).ToString
+                    For Each valueName As String In dataSourcesKey.GetValueNames()
+                        If valueName = DsnName Then
+                            dbDriver = dataSourcesKey.GetValue(valueName).ToString
                         End If
                     Next
                 End If
@@ -103,8 +99,8 @@ Public Class OdbcKey
                 MsgBox("exception: " & ex.Message)
                 Return False
             Finally
-                If Not reg_primary Is Nothing Then reg_primary.Close()
-                If Not reg_secondary Is Nothing Then reg_secondary.Close()
+                If Not dsnKey Is Nothing Then dsnKey.Close()
+                If Not dataSourcesKey Is Nothing Then dataSourcesKey.Close()
             End Try
         Else
             Return False

@@ -1688,7 +1688,7 @@ Public Class StartClass
             ' StreamWriter with a path truncates the file and writes UTF-8 without a byte order
             ' mark.
             Using objWriter As New System.IO.StreamWriter(oeeResourceFullname)
-                objWriter.Write(My.Resources.movicon_Scrip_OEE)
+                objWriter.Write(My.Resources.movicon_Script_OEE)
             End Using
 
         End If

@@ -61,7 +61,7 @@ Public Class WizardController
         End If
         ' A wizard can be started again only after it has completed, and a restart begins again
         ' from the first page.
-        If (Not _wizardIndex = -1) AndAlso Not _complete Then
+        If _wizardIndex <> -1 AndAlso Not _complete Then
             Throw New Exception("Wizard has already been started")
         End If
         _complete = False
@@ -73,9 +73,8 @@ Public Class WizardController
             Dim fc As UserControl = CType(_wizardUserControls(_wizardIndex), UserControl)
             InitUserControl(fc)
             'esegui la startup function della prima pagina utilizzando l'interface
-            Dim _wup As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
-            _wup.EnterAction()
-            _wup = Nothing
+            Dim wizardStep As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
+            wizardStep.EnterAction()
         Catch ex As Exception
         End Try
         _wizardDialog.Display = True
@@ -116,23 +115,23 @@ Public Class WizardController
     ''' closes with that result.
     ''' </summary>
     Private Sub CloseWizard(Optional diagResult As DialogResult = DialogResult.Cancel)
-        Dim _ListaDl As List(Of String)
-        Dim _ListaVar As List(Of String)
-        Dim _ListaSin As List(Of String)
-        Dim _stringaDL As String = ""
-        Dim _stringaVar As String = ""
-        Dim _stringaSin As String = ""
-        Dim _stringaMessaggio As String = ""
+        Dim listaDl As List(Of String)
+        Dim listaVar As List(Of String)
+        Dim listaSin As List(Of String)
+        Dim stringaDL As String = ""
+        Dim stringaVar As String = ""
+        Dim stringaSin As String = ""
+        Dim stringaMessaggio As String = ""
 
         'Controllo se sono state richieste modifiche, in tal caso esequo il SALVATAGGIO delle risorse create
         If diagResult = DialogResult.OK Then
             ' The returned name lists feed the summary shown at the end. _SysVar_ is listed only
             ' when Crea_Variabile_SysVar reports True.
-            _ListaDl = StartClass.Crea_DataLogger()
-            _ListaVar = StartClass.Crea_VariabiliMacchine()
+            listaDl = StartClass.Crea_DataLogger()
+            listaVar = StartClass.Crea_VariabiliMacchine()
 
             If StartClass.Crea_Variabile_SysVar() Then
-                _ListaVar.Add("_SysVar_")
+                listaVar.Add("_SysVar_")
             End If
             StartClass.SetStartUpCommand()
             StartClass.WriteUpdateVarScript()
@@ -143,7 +142,7 @@ Public Class WizardController
             ' aggiornamento soluzione report
             StartClass.EditReportSolution()
 
-            _ListaSin = StartClass.CreaSinottico
+            listaSin = StartClass.CreaSinottico
 
             ' pubblica reports
             If StartClass.projectSettings.deployReport Then
@@ -177,35 +176,35 @@ Public Class WizardController
 
             ' Each list becomes one name per line. An empty list adds no section, so the summary
             ' box can be empty.
-            For i As Integer = 0 To _ListaDl.Count - 1
-                _stringaDL &= _ListaDl(i) & ControlChars.NewLine
+            For i As Integer = 0 To listaDl.Count - 1
+                stringaDL &= listaDl(i) & ControlChars.NewLine
             Next
 
-            For i As Integer = 0 To _ListaVar.Count - 1
-                _stringaVar &= _ListaVar(i) & ControlChars.NewLine
+            For i As Integer = 0 To listaVar.Count - 1
+                stringaVar &= listaVar(i) & ControlChars.NewLine
             Next
 
-            If Not _stringaDL = "" Then
-                _stringaMessaggio &= StartClass.GetXmlMessage("Sono stati Creati/Modificati i seguenti DataLogger:") & ControlChars.NewLine
-                _stringaMessaggio &= _stringaDL & ControlChars.NewLine
+            If stringaDL <> "" Then
+                stringaMessaggio &= StartClass.GetXmlMessage("Sono stati Creati/Modificati i seguenti DataLogger:") & ControlChars.NewLine
+                stringaMessaggio &= stringaDL & ControlChars.NewLine
             End If
 
-            If Not _stringaVar = "" Then
-                _stringaMessaggio &= StartClass.GetXmlMessage("Sono state Create/Modificate le seguenti Variabili:") & ControlChars.NewLine
-                _stringaMessaggio &= _stringaVar & ControlChars.NewLine
+            If stringaVar <> "" Then
+                stringaMessaggio &= StartClass.GetXmlMessage("Sono state Create/Modificate le seguenti Variabili:") & ControlChars.NewLine
+                stringaMessaggio &= stringaVar & ControlChars.NewLine
             End If
 
-            For i As Integer = 0 To _ListaSin.Count - 1
-                _stringaSin &= _ListaSin(i) & ControlChars.NewLine
+            For i As Integer = 0 To listaSin.Count - 1
+                stringaSin &= listaSin(i) & ControlChars.NewLine
             Next
 
-            If Not _stringaSin = "" Then
-                _stringaMessaggio &= StartClass.GetXmlMessage("Sono stati Creati i seguenti Sinottici:") & ControlChars.NewLine
-                _stringaMessaggio &= _stringaSin & ControlChars.NewLine
+            If stringaSin <> "" Then
+                stringaMessaggio &= StartClass.GetXmlMessage("Sono stati Creati i seguenti Sinottici:") & ControlChars.NewLine
+                stringaMessaggio &= stringaSin & ControlChars.NewLine
             End If
 
 
-            MsgBox(_stringaMessaggio, MsgBoxStyle.Information, "Wizard OEE")
+            MsgBox(stringaMessaggio, MsgBoxStyle.Information, "Wizard OEE")
 
             ' Do a DB Bakup
             Dim risposta As String = commonFunc.BackUP_DB()
@@ -238,9 +237,8 @@ Public Class WizardController
 
                 Dim fc As UserControl = CType(_wizardUserControls(_wizardIndex), UserControl)
                 InitUserControl(fc)
-                Dim _wup As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
-                _wup.EnterAction()
-                _wup = Nothing
+                Dim wizardStep As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
+                wizardStep.EnterAction()
             Catch ex As Exception
                 MsgBox(StartClass.GetXmlMessage("Eccezione: ") & ex.Message)
             End Try
@@ -256,30 +254,29 @@ Public Class WizardController
                 InitUserControl(fc)
                 _wizardIndex -= 1
                 'esegui la startup function della pagina utilizzando l'interface
-                Dim _wup As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
-                _wup.EnterAction()
-                _wup = Nothing
+                Dim wizardStep As IWizardUserControl = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)
+                wizardStep.EnterAction()
             Catch
             End Try
         End If
     End Sub
 
     Public Sub Wizard_NavigateFinish(ByVal sender As Object, ByVal e As EventArgs)
-        Dim _ris As Integer
+        Dim ris As Integer
         ' ExitAction runs here and again before closing, and OK is used only when the second
-        ' result is 0. If the second call throws, a message is shown and _ris stays 0, so the
+        ' result is 0. If the second call throws, a message is shown and ris stays 0, so the
         ' wizard still closes with OK.
         If (TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl)).ExitAction() > 0 Then
             Exit Sub
         End If
 
-        If Not _wizardIndex >= _wizardUserControls.Count Then
+        If _wizardIndex < _wizardUserControls.Count Then
             Try
-                _ris = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl).ExitAction
+                ris = TryCast(_wizardUserControls(_wizardIndex), IWizardUserControl).ExitAction
             Catch ex As Exception
                 MsgBox(StartClass.GetXmlMessage("Wizard_NavigateFinish() -> eccezione: ") & ex.Message, MsgBoxStyle.Exclamation, "Wizard OEE")
             End Try
-            If _ris = 0 Then
+            If ris = 0 Then
                 CloseWizard(DialogResult.OK)
             End If
         Else

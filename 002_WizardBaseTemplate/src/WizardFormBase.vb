@@ -111,7 +111,7 @@ Partial Public Class WizardFormBase
         Select Case btn
             Case Enumerations.NavigationButtons.NextButton
                 RadBtn_Next.Enabled = val
-            Case Enumerations.NavigationButtons.PreviusButton
+            Case Enumerations.NavigationButtons.PreviousButton
                 RadBtn_Previous.Enabled = val
             Case Enumerations.NavigationButtons.CancelButton
                 RadBtn_Cancel.Enabled = val

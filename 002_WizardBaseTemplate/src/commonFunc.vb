@@ -54,8 +54,6 @@ Module commonFunc
         Dim ds As New DataSet
         Dim lcol As New DataGridViewComboBoxColumn
         Dim command As OdbcCommand
-        Dim tmpCol As DataGridViewComboBoxColumn
-        Dim startTime As Integer = 0
         Dim sqlText As String = Nothing
         OpenConn()
 
@@ -91,9 +89,7 @@ Module commonFunc
             End With
 
 
-            tmpCol = lcol
-
-            Return tmpCol
+            Return lcol
 
         Catch ex As Exception
             MessageBox.Show("Can not open connection ! ")
@@ -108,7 +104,7 @@ Module commonFunc
     ''' "Allarme 3". With numItems of 0 or less, only the blank row remains.
     ''' </summary>
     Public Function CreateComboStatico(ByVal dispString As String, numItems As Integer, columnName As String, type As Type, Optional Translate As Boolean = False, Optional DispBaseIndex As Integer = 0) As DataGridViewComboBoxColumn
-        Dim startTime As Integer = 0
+        Dim firstId As Integer = 0
         Dim lcol As New DataGridViewComboBoxColumn
 
         Dim allarmiDT As New DataTable("tAllarmi" & columnName)
@@ -129,7 +125,7 @@ Module commonFunc
         rowVal(1) = ""
         allarmiDT.Rows.Add(rowVal)
 
-        For i As Integer = startTime To numItems - 1
+        For i As Integer = firstId To numItems - 1
             rowVal(0) = i
             rowVal(1) = dispString & " " & CStr(i + DispBaseIndex)
             allarmiDT.Rows.Add(rowVal)
@@ -178,7 +174,6 @@ Module commonFunc
         Dim sqlAdap As New OdbcDataAdapter
         Dim ds As New DataSet
         Dim command As OdbcCommand
-        Dim startTime As Integer = 0
         Dim sqlText As String = Nothing
 
         OpenConn()
@@ -215,7 +210,6 @@ Module commonFunc
         Dim sqlAdap As New OdbcDataAdapter
         Dim ds As New DataSet
         Dim command As OdbcCommand
-        Dim startTime As Integer = 0
         Dim sqlText As String = Nothing
         Dim lStruct As MaccSettings
         Dim lRow As DataRow
@@ -256,7 +250,6 @@ Module commonFunc
         Dim sqlAdap As New OdbcDataAdapter
         Dim command As OdbcCommand
         Dim ds As New DataSet
-        Dim startTime As Integer = 0
         Dim sqlText As String = Nothing
 
         OpenConn()
@@ -296,7 +289,6 @@ Module commonFunc
         Dim sqlAdap As New OdbcDataAdapter
         Dim command As OdbcCommand
         Dim ds As New DataSet
-        Dim startTime As Integer = 0
         Dim langCol As String
         Dim sqlText As String = Nothing
 

@@ -18,7 +18,7 @@ Public Class ucStep2
 
     Private Const vbAPINull As Integer = 0
 
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" Alias "SQLConfigDataSource" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
+    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" Alias "SQLConfigDataSource" (ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
 
     Private Const ODBC_ADD_DSN As Short = 1
 
@@ -26,8 +26,8 @@ Public Class ucStep2
     ''' Holds the DSN, UID and PWD values taken from a connection string returned by the driver
     ''' dialog.
     ''' </summary>
-    Public Structure DSnMembers
-        Dim DSn As String
+    Public Structure DsnMembers
+        Dim Dsn As String
         Dim Uid As String
         Dim Pwd As String
     End Structure
@@ -63,32 +63,30 @@ Public Class ucStep2
         ' The current user's DSNs are searched before the machine-wide ones, so a user DSN hides a
         ' system DSN of the same name. Returns Nothing when neither list has the name or the
         ' registry read fails.
-        Dim mack As Microsoft.Win32.RegistryKey
+        Dim dsnListKey As Microsoft.Win32.RegistryKey
         Dim dict As New Collections.Generic.Dictionary(Of String, String)
 
         Try
             'reading ODBC Data Key
-            mack = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources", False)
+            dsnListKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources", False)
 
             'is there a key
-            If Not mack Is Nothing Then
-                For Each valName As String In mack.GetValueNames
+            If Not dsnListKey Is Nothing Then
+                For Each valName As String In dsnListKey.GetValueNames
                     If valName = odbcName Then
-                        Dim res As New OdbcKey(valName, Enumerations.DataSourceType.User)
-                        Return res
+                        Return New OdbcKey(valName, Enumerations.DataSourceType.User)
                     End If
                 Next
             End If
 
-            If Not mack Is Nothing Then mack.Close()
-            mack = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources", False)
+            If Not dsnListKey Is Nothing Then dsnListKey.Close()
+            dsnListKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\ODBC\ODBC.INI\ODBC Data Sources", False)
 
             'is there a key
-            If Not mack Is Nothing Then
-                For Each valName As String In mack.GetValueNames
+            If Not dsnListKey Is Nothing Then
+                For Each valName As String In dsnListKey.GetValueNames
                     If valName = odbcName Then
-                        Dim res As New OdbcKey(valName, Enumerations.DataSourceType.System)
-                        Return res
+                        Return New OdbcKey(valName, Enumerations.DataSourceType.System)
                     End If
                 Next
             End If
@@ -96,7 +94,7 @@ Public Class ucStep2
         Catch ex As Exception
             MsgBox(StartClass.GetXmlMessage("FindOdbc - exception: ") & ex.Message, MsgBoxStyle.Exclamation, "Wizard OEE")
         Finally
-            If Not mack Is Nothing Then mack.Close()
+            If Not dsnListKey Is Nothing Then dsnListKey.Close()
         End Try
 
 
@@ -122,16 +120,16 @@ Public Class ucStep2
         ' Attributes are separated by NUL characters. The string marshaller appends one more NUL,
         ' which closes the list with the double NUL the ODBC installer expects. Example:
         ' "DSN=Line1_OEE\0Description=...\0Server=SRV01\0Database=Line1_OEE\0\0".
-        dsnBuffer = "DSN=" & odbcName & System.Convert.ToChar(0)
-        dsnBuffer &= "Description=Movicon ODBC" & System.Convert.ToChar(0)
-        If settings.trusted_connection Then dsnBuffer &= "Trusted_Connection=Yes" & System.Convert.ToChar(0)
-        dsnBuffer &= "Server=" & settings.server & System.Convert.ToChar(0)
+        dsnBuffer = "DSN=" & odbcName & ControlChars.NullChar
+        dsnBuffer &= "Description=Movicon ODBC" & ControlChars.NullChar
+        If settings.trusted_connection Then dsnBuffer &= "Trusted_Connection=Yes" & ControlChars.NullChar
+        dsnBuffer &= "Server=" & settings.server & ControlChars.NullChar
         ' With no database in the settings, the DSN name doubles as the database name. For
         ' example, odbcName "Line1_OEE" gives "Database=Line1_OEE".
         If settings.database = "" Then
-            dsnBuffer &= "Database=" & odbcName & System.Convert.ToChar(0)
+            dsnBuffer &= "Database=" & odbcName & ControlChars.NullChar
         Else
-            dsnBuffer &= "Database=" & settings.database & System.Convert.ToChar(0)
+            dsnBuffer &= "Database=" & settings.database & ControlChars.NullChar
         End If
 
         If tipo = Enumerations.DataSourceType.User Then
@@ -206,7 +204,7 @@ Public Class ucStep2
             If Not odbc Is Nothing Then
                 ' Only DSNs using a SQL Server driver prefill the form; any other DSN leaves it
                 ' unchanged.
-                If (odbc.dbDriver).Contains("SQL Server") Then
+                If odbc.dbDriver.Contains("SQL Server") Then
                     SqlInstancesComboBox.Text = odbc.dbServerInstance
                     ' Credentials are never copied from the DSN, so with a SQL login the user
                     ' types them again.
@@ -310,8 +308,7 @@ Public Class ucStep2
                             Case "Trusted_Connection"
                                 ' Only the text "yes" enables a trusted connection; any other text
                                 ' gives False.
-                                settings.trusted_connection = IIf(xmlElement.InnerText = "yes",
-                                                                  True, False)
+                                settings.trusted_connection = (xmlElement.InnerText = "yes")
 
                         End Select
                     Next
@@ -334,18 +331,16 @@ Public Class ucStep2
     End Function
 
     Public Function TestOdbcConnection(ByVal connectionString As String) As Boolean
-        Dim cnString As String
+        Dim sqlText As String
 
         Try
             Using cn As New Odbc.OdbcConnection(connectionString)
 
-                cnString = "SELECT SERVERPROPERTY('productversion'), SERVERPROPERTY ('productlevel'), SERVERPROPERTY ('edition')"
+                sqlText = "SELECT SERVERPROPERTY('productversion'), SERVERPROPERTY ('productlevel'), SERVERPROPERTY ('edition')"
 
-                Using cmd As New Odbc.OdbcCommand(cnString, cn)
+                Using cmd As New Odbc.OdbcCommand(sqlText, cn)
 
-                    Dim myNumber As String
                     Dim breakingVerString() As String
-                    Dim breaks As Integer
                     Dim aReader As Odbc.OdbcDataReader
                     Dim permission As String
 
@@ -357,12 +352,6 @@ Public Class ucStep2
                         ' HasRows is read after Read. If no row comes back, the version check is
                         ' skipped and the permission check still runs.
                         If aReader.HasRows Then
-                            myNumber = aReader.FieldCount
-                            myNumber = aReader.RecordsAffected
-
-                            breaks = (aReader.Item(0).ToString.Split(".").Length)
-                            ReDim breakingVerString(0 To breaks)
-
                             breakingVerString = aReader.Item(0).ToString.Split(".")
 
                             ' The major version is stored before the minimum check, so it is kept
@@ -386,8 +375,8 @@ Public Class ucStep2
                     ' The login must hold CREATE ANY DATABASE, reported as "1". Any other value
                     ' stops the test, and a NULL result reads as an empty string, so it also
                     ' fails.
-                    cnString = "SELECT HAS_PERMS_BY_NAME('', '', 'CREATE ANY DATABASE')"
-                    cmd.CommandText = cnString
+                    sqlText = "SELECT HAS_PERMS_BY_NAME('', '', 'CREATE ANY DATABASE')"
+                    cmd.CommandText = sqlText
                     aReader = cmd.ExecuteReader
                     Using aReader
 
@@ -398,7 +387,7 @@ Public Class ucStep2
                                     permission = aReader.Item(0).ToString
 
                                     Console.WriteLine(String.Format("permission = {0}", aReader.Item(0).ToString))
-                                    If Not (permission = "1") Then
+                                    If permission <> "1" Then
                                         MsgBox(StartClass.GetXmlMessage("L'utente della connessione ODBC non ha sufficienti permessi per proseguire!") &
                                                vbCrLf & StartClass.GetXmlMessage("Selezionare un'altra connessione ODBC."),
                                                MsgBoxStyle.OkOnly)
@@ -426,18 +415,16 @@ Public Class ucStep2
     ''' connection string and without storing the version. It runs before any DSN exists.
     ''' </summary>
     Public Function TestSql_VersionPermission(ByVal connectionString As String) As Boolean
-        Dim cnString As String
+        Dim sqlText As String
 
         Try
             Using cn As New SqlClient.SqlConnection(connectionString)
 
-                cnString = "SELECT SERVERPROPERTY('productversion'), SERVERPROPERTY ('productlevel'), SERVERPROPERTY ('edition')"
+                sqlText = "SELECT SERVERPROPERTY('productversion'), SERVERPROPERTY ('productlevel'), SERVERPROPERTY ('edition')"
 
-                Using cmd As New SqlCommand(cnString, cn)
+                Using cmd As New SqlCommand(sqlText, cn)
 
-                    Dim myNumber As String
                     Dim breakingVerString() As String
-                    Dim breaks As Integer
                     Dim aReader As SqlDataReader
                     Dim permission As String
 
@@ -447,12 +434,6 @@ Public Class ucStep2
                     Using aReader
                         aReader.Read()
                         If aReader.HasRows Then
-                            myNumber = aReader.FieldCount
-                            myNumber = aReader.RecordsAffected
-
-                            breaks = (aReader.Item(0).ToString.Split(".").Length)
-                            ReDim breakingVerString(0 To breaks)
-
                             breakingVerString = aReader.Item(0).ToString.Split(".")
 
                             If Not (Convert.ToInt32(breakingVerString(0)) > 10 Or (Convert.ToInt32(breakingVerString(0)) = 10 And Convert.ToInt32(breakingVerString(1)) >= 50)) Then
@@ -465,8 +446,8 @@ Public Class ucStep2
                         End If
                     End Using
 
-                    cnString = "SELECT HAS_PERMS_BY_NAME('', '', 'CREATE ANY DATABASE')"
-                    cmd.CommandText = cnString
+                    sqlText = "SELECT HAS_PERMS_BY_NAME('', '', 'CREATE ANY DATABASE')"
+                    cmd.CommandText = sqlText
                     aReader = cmd.ExecuteReader
                     Using aReader
 
@@ -477,7 +458,7 @@ Public Class ucStep2
                                     permission = aReader.Item(0).ToString
 
                                     Console.WriteLine(String.Format("permission = {0}", aReader.Item(0).ToString))
-                                    If Not (permission = "1") Then
+                                    If permission <> "1" Then
                                         MsgBox(StartClass.GetXmlMessage("L'utente della connessione SQL non ha sufficienti permessi per proseguire!") &
                                                vbCrLf & StartClass.GetXmlMessage("Selezionare un'altro Server."),
                                                MsgBoxStyle.OkOnly)
@@ -501,17 +482,16 @@ Public Class ucStep2
     End Function
 
     Public Function TestSql_ExistDatabase(ByVal connectionString As String, ByVal dbname As String) As Boolean
-        Dim cnString As String
+        Dim sqlText As String
 
         Try
             Dim ris As Boolean
-            Dim myNumber As String
 
             Using cn As New SqlClient.SqlConnection(connectionString)
 
-                cnString = "select * from sysdatabases where name = @name"
+                sqlText = "select * from sysdatabases where name = @name"
 
-                Using cmd As New SqlCommand(cnString, cn)
+                Using cmd As New SqlCommand(sqlText, cn)
                     ' Nothing is replaced by an empty string because a parameter without a value
                     ' makes the query fail. The name is sent as a parameter, never spliced into
                     ' the SQL text.
@@ -524,9 +504,6 @@ Public Class ucStep2
                         aReader.Read()
                         ' Any matching row means the database exists.
                         If aReader.HasRows Then
-                            myNumber = aReader.FieldCount
-                            myNumber = aReader.RecordsAffected
-
                             ris = True
                         Else
                             ris = False
@@ -572,7 +549,7 @@ Public Class ucStep2
 
                     ' The row count is not checked. Restore errors surface as exceptions and end
                     ' in the Catch.
-                    Dim result As Integer = cmd.ExecuteNonQuery()
+                    cmd.ExecuteNonQuery()
 
                     Return True
                 End Using
@@ -649,7 +626,7 @@ Public Class ucStep2
         ' The connection string for the OEE database is saved before the server tests. serverConn
         ' targets master because the OEE database may not exist yet.
         StartClass.projectSettings.connectionStringSQL = connString
-        If Not (TestSql_VersionPermission(serverConn)) Then Return 1
+        If Not TestSql_VersionPermission(serverConn) Then Return 1
         If Not TestSql_ExistDatabase(serverConn, oeeDb) Then
             ' Controllo se il server selezionato è in locale oopure è un server remoto
             Dim server As String = SqlInstancesComboBox.Text
@@ -689,7 +666,7 @@ Public Class ucStep2
 
         End If
 
-        Dim aStr As String
+        Dim odbcConnString As String
 
         Try
 
@@ -700,11 +677,11 @@ Public Class ucStep2
             ' The ODBC test connects through the DSN by name, so the DSN must be created before
             ' TestOdbcConnection runs. With a SQL login this gives e.g.
             ' "Dsn=Line1_OEE;uid=op;pwd=x".
-            aStr = "Dsn=" & oeeDb
+            odbcConnString = "Dsn=" & oeeDb
 
             If trustedCheckBox.CheckState <> CheckState.Checked Then
-                aStr &= ";uid=" & usernameTextBox.Text
-                aStr &= ";pwd=" & passwordTextBox.Text
+                odbcConnString &= ";uid=" & usernameTextBox.Text
+                odbcConnString &= ";pwd=" & passwordTextBox.Text
             End If
 
             If pluginSettings Is Nothing Then
@@ -722,11 +699,11 @@ Public Class ucStep2
                 Return 1
             End If
 
-            If TestOdbcConnection(aStr) Then
+            If TestOdbcConnection(odbcConnString) Then
 
                 ' The DSN and credentials are recorded only once the ODBC test passes. With a
                 ' trusted connection, user and password are stored empty.
-                StartClass.projectSettings.connectionString = aStr
+                StartClass.projectSettings.connectionString = odbcConnString
                 StartClass.projectSettings.selectedDSN = oeeDb
 
                 If StartClass.projectSettings.odbcSelectedValues Is Nothing Then
@@ -899,14 +876,14 @@ Public Class ucStep2
         Dim parHandle As IntPtr = TryCast(sender, Control).Parent.Handle
 
         Dim cnString As String = VisualizzaDialog(parHandle)
-        Dim elem As DSnMembers = ParseOdbcString(cnString)
+        Dim elem As DsnMembers = ParseOdbcString(cnString)
 
         '
         ' Save actual combobox dsn, that in case of unworkable connection will be reverted
         '
         Dim revertDSN As Integer = OdbcNameComboBox.SelectedIndex
 
-        If Not IsDsnCompatible(elem.DSn) Then
+        If Not IsDsnCompatible(elem.Dsn) Then
             MsgBox(StartClass.GetXmlMessage("La connessione creata non è compatibile con i requisiti minimi."))
             OdbcNameComboBox.SelectedIndex = revertDSN
             Exit Sub
@@ -921,42 +898,42 @@ Public Class ucStep2
         '
         UpdateOdbcDSN()
 
-        If (memOdbc.DsnList.ContainsKey(elem.DSn)) Then
-            OdbcNameComboBox.SelectedIndex = memOdbc.DsnList.IndexOfKey(elem.DSn)
+        If (memOdbc.DsnList.ContainsKey(elem.Dsn)) Then
+            OdbcNameComboBox.SelectedIndex = memOdbc.DsnList.IndexOfKey(elem.Dsn)
 
         End If
 
         memSelectedKey.user = elem.Uid
         memSelectedKey.password = elem.Pwd
-        memSelectedKey.DsnName = elem.DSn
+        memSelectedKey.DsnName = elem.Dsn
 
     End Sub
 
-    Private Function ParseOdbcString(ByVal cnStr As String) As DSnMembers
-        Dim result As DSnMembers
-        result.DSn = ""
+    Private Function ParseOdbcString(ByVal cnStr As String) As DsnMembers
+        Dim result As DsnMembers
+        result.Dsn = ""
         result.Pwd = ""
         result.Uid = ""
 
         ' Pairs are split on ";" and then "=". A key is recognised when the upper-cased pair
-        ' contains "DSN", "UID" or "PWD". For example, "DSN=Line1;UID=op;PWD=x" gives DSn "Line1",
+        ' contains "DSN", "UID" or "PWD". For example, "DSN=Line1;UID=op;PWD=x" gives Dsn "Line1",
         ' Uid "op", Pwd "x". Keys that are absent stay empty.
-        Dim members As List(Of String) = cnStr.Split(CType(";", Char)).ToList()
+        Dim members As List(Of String) = cnStr.Split(";"c).ToList()
         For Each item As String In members
             If item.ToUpper.Contains("DSN") Then
-                Dim elements As List(Of String) = item.Split(CType("=", Char)).ToList
+                Dim elements As List(Of String) = item.Split("="c).ToList
                 If elements.Count >= 1 Then
-                    result.DSn = elements(1)
+                    result.Dsn = elements(1)
                 End If
             End If
             If item.ToUpper.Contains("UID") Then
-                Dim elements As List(Of String) = item.Split(CType("=", Char)).ToList
+                Dim elements As List(Of String) = item.Split("="c).ToList
                 If elements.Count >= 1 Then
                     result.Uid = elements(1)
                 End If
             End If
             If item.ToUpper.Contains("PWD") Then
-                Dim elements As List(Of String) = item.Split(CType("=", Char)).ToList
+                Dim elements As List(Of String) = item.Split("="c).ToList
                 If elements.Count >= 1 Then
                     ' All after the first "=", as a password may hold "=" itself.
                     result.Pwd = String.Join("=", elements.Skip(1))
@@ -1051,8 +1028,6 @@ Public Class ucStep2
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim worker As System.ComponentModel.BackgroundWorker = CType(sender, System.ComponentModel.BackgroundWorker)
-
         If SqlInstancesComboBox.DataSource Is Nothing Then
             Dim sList As String()
             sList = GetSqlServerList()
@@ -1066,12 +1041,9 @@ Public Class ucStep2
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         Try
-            Dim t As Type
             Dim lista As String()
             ' No server found leaves Result unset, and the list empty.
             If e.Result Is Nothing Then Exit Try
-            t = e.Result.GetType()
-
             lista = CType(e.Result, String())
 
             If lista.Length > 0 Then

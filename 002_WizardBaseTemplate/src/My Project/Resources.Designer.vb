@@ -46,9 +46,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property movicon_Scrip_OEE() As String
+        Friend ReadOnly Property movicon_Script_OEE() As String
             Get
-                Return ResourceManager.GetString("movicon_Scrip_OEE")
+                Return ResourceManager.GetString("movicon_Script_OEE")
             End Get
         End Property
 
