@@ -2097,9 +2097,7 @@ Public Class StartClass
 
             strSplit = projectSettings.dbServerInstance.Split("\")
             dbServerName = strSplit(0)
-            If Not dbServerName.ToLower().Contains("local") Then
-
-            Else
+            If dbServerName.ToLower().Contains("local") Then
                 dbServerName = "localhost"
             End If
 

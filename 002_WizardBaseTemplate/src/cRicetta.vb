@@ -97,10 +97,8 @@ Public Class cRicetta
         cmd = New OdbcCommand("UPDATE trk2.tRicette SET codice=?, Descrizione = ?, fattoreMoltIn=?,fattoreMoltOut=?,Attivo = ? WHERE ID = ?", commonFunc.odbcConn)
         cmd.Parameters.Add("@Codice", OdbcType.Char, 15, "Codice")
         cmd.Parameters.Add("@Descrizione", OdbcType.VarChar, 50, "Descrizione")
-        ' The parameter names do not match the columns, but ODBC binds by position, so only the
-        ' order matters.
-        cmd.Parameters.Add("@ID_UDM_In", OdbcType.Int, 1, "fattoreMoltIn")
-        cmd.Parameters.Add("@ID_UDM_Out", OdbcType.Int, 1, "fattoreMoltOut")
+        cmd.Parameters.Add("@fattoreMoltIn", OdbcType.Int, 1, "fattoreMoltIn")
+        cmd.Parameters.Add("@fattoreMoltOut", OdbcType.Int, 1, "fattoreMoltOut")
         cmd.Parameters.Add("@Attivo", OdbcType.Bit, 1, "Attivo")
         cmd.Parameters.Add("@ID", OdbcType.Int, 4, "ID")
         adap.UpdateCommand = cmd

@@ -122,7 +122,7 @@ Public Class cTurni
 
                 ' Values follow the SELECT column order, ID through OraFine. Attivo is left to its
                 ' default of 1. EndsNextDay compares the unadjusted template times.
-                drdest = tTurni.Rows.Add(Nothing, Nothing, dr("Turno"), i, StartDate.Hour, StartDate.Minute, totalMinutes, IIf(dr("inizio") > dr("fine") Or totalMinutes = 1440, 1, 0), IDMac, dr("Inizio"), dr("fine"))
+                tTurni.Rows.Add(Nothing, Nothing, dr("Turno"), i, StartDate.Hour, StartDate.Minute, totalMinutes, IIf(dr("inizio") > dr("fine") Or totalMinutes = 1440, 1, 0), IDMac, dr("Inizio"), dr("fine"))
 
             Next
         Next

@@ -55,14 +55,12 @@ Public Class cUDM
         ' in its WHERE clause.
         tUDM.Rows.Clear()
         odbcadap.Fill(tUDM)
-        Exit Sub
     End Sub
     Public Sub RejectChanges()
         ' Rejects all changes 
         commonFunc.OpenConn()
         tUDM.Rows.Clear()
         odbcadap.Fill(tUDM)
-        Exit Sub
     End Sub
     Private Function ReadTable() As DataTable
         Dim dataSet As New DataSet

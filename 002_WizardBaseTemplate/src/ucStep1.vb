@@ -113,13 +113,13 @@ Public Class ucStep1
     ''' Besides checking, this fills projectSettings, so every call overwrites the shared settings.
     ''' Any load, parse or lookup error is caught and gives False.
     ''' </summary>
-    Private Function ProgettoValido(ByVal prjName As FileInfo) As Boolean
+    Private Function ProgettoValido(ByVal prjFile As FileInfo) As Boolean
         Dim docprj As New XmlDocument
         Dim NodeElem As XmlElement
         Dim nodeList As XmlNodeList
 
         Try
-            docprj.Load(prjName.FullName)
+            docprj.Load(prjFile.FullName)
 
             ' The file counts as a project only if the root element is ProjectSettings with at
             ' least one Build child.
@@ -131,9 +131,9 @@ Public Class ucStep1
                 StartClass.projectSettings.ProjectDataPath = NodeElem.GetAttribute("Data")
                 ' Strips the extension, e.g. "C:\Progetti\Progetto1.movprj" gives "Progetto1" and
                 ' "C:\Progetti\Progetto1.movrealtimedb".
-                StartClass.projectSettings.ProjectName = prjName.Name.Substring(0, prjName.Name.Length - prjName.Extension.Length)
-                StartClass.projectSettings.ProjectRealtimedb_fullname = Path.Combine(prjName.DirectoryName, StartClass.projectSettings.ProjectName & ".movrealtimedb")
-                StartClass.projectSettings.validProjectFullName = prjName.FullName
+                StartClass.projectSettings.ProjectName = prjFile.Name.Substring(0, prjFile.Name.Length - prjFile.Extension.Length)
+                StartClass.projectSettings.ProjectRealtimedb_fullname = Path.Combine(prjFile.DirectoryName, StartClass.projectSettings.ProjectName & ".movrealtimedb")
+                StartClass.projectSettings.validProjectFullName = prjFile.FullName
                 Return True
             Else
                 Return False

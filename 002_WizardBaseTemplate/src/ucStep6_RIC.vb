@@ -23,7 +23,7 @@ Public Class ucStep6_RIC
         LoadRIC()
         Dim MainCaption As String = SetCaptions(Me)
         ' The main caption changes only when SetCaptions returns a value.
-        If Not (IsNothing(MainCaption)) Then
+        If Not IsNothing(MainCaption) Then
             SetMainCaption(MainCaption)
         End If
         Try

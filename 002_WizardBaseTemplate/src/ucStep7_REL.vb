@@ -154,12 +154,12 @@ Public Class ucStep7_REL
 
     Private Sub dgRelMac_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgRelMac.DataError
         Dim msg As String
-        If TypeOf (e.Exception) Is NoNullAllowedException Then
+        If TypeOf e.Exception Is NoNullAllowedException Then
             msg = GetCaption("msgErrCampiVuoti")
             MsgBox(msg, MsgBoxStyle.Exclamation)
             e.Cancel = True
         End If
-        If TypeOf (e.Exception) Is ConstraintException Then
+        If TypeOf e.Exception Is ConstraintException Then
             ' The message is picked by the column index, so a constraint failure in column 3 reads
             ' msgRelDataErr3.
             msg = GetCaption("msgRelDataErr" & Trim(e.ColumnIndex.ToString))

@@ -216,12 +216,12 @@ Public Class ucStep8_ALM
     Private Sub dgAllarmi_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgAllarmi.DataError
         Dim msg As String
 
-        If TypeOf (e.Exception) Is Data.NoNullAllowedException Then
+        If TypeOf e.Exception Is Data.NoNullAllowedException Then
             msg = commonFunc.GetCaption("msgErrCampiVuoti")
             MsgBox(msg, MsgBoxStyle.Exclamation)
             e.Cancel = True
         End If
-        If TypeOf (e.Exception) Is ConstraintException Then
+        If TypeOf e.Exception Is ConstraintException Then
             ' The caption key follows the column index, so a constraint error in column 4 reads
             ' "msgALMDataErr4". Other exception types leave e.Cancel untouched.
             msg = commonFunc.GetCaption("msgALMDataErr" & Trim(e.ColumnIndex.ToString))

@@ -6,7 +6,7 @@ Public Class ucStep9_TURNI
         LoadTUR()
 
         Dim caption As String = SetCaptions(Me)
-        If Not (IsNothing(caption)) Then SetMainCaption(caption)
+        If Not IsNothing(caption) Then SetMainCaption(caption)
         Try
             ' Fails when the grid has no rows; the error is ignored so the step still opens.
             dgTurni.CurrentCell = dgTurni.Rows(0).Cells(2)
@@ -206,7 +206,7 @@ Public Class ucStep9_TURNI
                     If e.ColumnIndex = 9 Then
                         ' When the start is edited, the stored end time becomes oraFine and the
                         ' typed start oraInizio. The other branch does the reverse.
-                        If dgTurni.Rows(e.RowIndex).Cells("OraFine").Value Is System.DBNull.Value = False Then
+                        If dgTurni.Rows(e.RowIndex).Cells("OraFine").Value IsNot System.DBNull.Value Then
                             oraFine = dgTurni.Rows(e.RowIndex).Cells("OraFine").Value
                             ' Reduced to its time of day so the stored value and the typed one
                             ' share the same date part before they are compared.
@@ -215,7 +215,7 @@ Public Class ucStep9_TURNI
                         End If
                         oraInizio = testoOrario
                     Else
-                        If dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value Is System.DBNull.Value = False Then
+                        If dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value IsNot System.DBNull.Value Then
                             oraInizio = dgTurni.Rows(e.RowIndex).Cells("OraInizio").Value
                             oraInizio = oraInizio.TimeOfDay.ToString
                             goNext = True
