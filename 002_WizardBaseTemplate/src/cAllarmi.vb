@@ -36,7 +36,7 @@ Public Class cAllarmi
 
 
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
-        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        DG.AllowUserToAddRows = Not OnMono
         ' A Nothing adapter means first load or a new machine; its SELECT is filtered on IDMac, so
         ' it cannot serve another machine.
         If IsNothing(sqladap) Then

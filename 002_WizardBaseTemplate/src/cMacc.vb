@@ -18,7 +18,7 @@ Public Class cMACC
     ''' </summary>
     Public Sub PopulateGrid(ByVal DG As DataGridView)
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
-        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        DG.AllowUserToAddRows = Not OnMono
         'leggo la tabella se non è gia' esistente
         If IsNothing(sqladap) Then
             ' The first call builds the adapter and binds the grid. Later calls refill the same

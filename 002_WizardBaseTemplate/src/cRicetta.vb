@@ -7,7 +7,7 @@ Public Class cRicetta
     Public Sub PopulateGrid(ByVal DG As DataGridView)
 
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
-        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        DG.AllowUserToAddRows = Not OnMono
         ' Later calls refill the same table so the grid binding stays valid.
         If IsNothing(sqladap) Then
             tRicetta = ReadTable()

@@ -24,7 +24,7 @@ Public Class cTurni
             End If
         End If
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
-        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        DG.AllowUserToAddRows = Not OnMono
         If IsNothing(sqladap) Then
             tTurni = ReadTable(IDMacchina)
             TakeGridEditsAsOnNet(tTurni)

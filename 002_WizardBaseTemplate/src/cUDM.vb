@@ -12,7 +12,7 @@ Public Class cUDM
     ''' </summary>
     Public Sub PopulateGrid(ByVal DG As DataGridView)
         ' Mono's DataGridView mishandles the new-row line of a bound table (see README): hidden there.
-        DG.AllowUserToAddRows = Type.GetType("Mono.Runtime") Is Nothing
+        DG.AllowUserToAddRows = Not OnMono
         ' Fill the DataTable.
         If IsNothing(odbcadap) Then
             tUDM = ReadTable()

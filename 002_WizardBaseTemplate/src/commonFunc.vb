@@ -9,6 +9,8 @@ Imports System.Text
 Module commonFunc
 
     Public Const NUM_ALLARMI As Integer = 30
+    ''' <summary>True under Mono, whose WinForms needs the lines that test it.</summary>
+    Public ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
     Public odbcConn As OdbcConnection
     Public Language_ID As Integer = -1
 
@@ -29,7 +31,7 @@ Module commonFunc
         Next
 
         With lcol
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
+            If OnMono Then .CellTemplate = New LookupComboBoxCell
             .DataSource = tmpDT
             .Name = columnName
             .HeaderText = columnName
@@ -78,7 +80,7 @@ Module commonFunc
             command.Dispose()
 
             With lcol
-                If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
+                If OnMono Then .CellTemplate = New LookupComboBoxCell
                 .DataSource = ds.Tables(0)
                 .Name = columnName
                 .HeaderText = columnName
@@ -131,7 +133,7 @@ Module commonFunc
             allarmiDT.Rows.Add(rowVal)
         Next
         With lcol
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New LookupComboBoxCell
+            If OnMono Then .CellTemplate = New LookupComboBoxCell
             .DataSource = allarmiDT
             .Name = columnName
             .HeaderText = columnName
@@ -146,12 +148,29 @@ Module commonFunc
 
     End Function
     ''' <summary>
+    ''' Called first in a page's CellBeginEdit. Mono's CurrencyManager holds the row that is current
+    ''' when the grid's list fills in an edit of its own, which only choosing another row ends: ended
+    ''' here, so typed values are stored at once, as on .NET.
+    ''' </summary>
+    Public Sub EndListEditOnMono(ByVal dg As DataGridView)
+        If OnMono Then dg.BindingContext(dg.DataSource).EndCurrentEdit()
+    End Sub
+
+    ''' <summary>
+    ''' Called last in a page's CellBeginEdit or DataError: Mono would commit the refused value again
+    ''' after each message, without end, so there it is dropped.
+    ''' </summary>
+    Public Sub DropRefusedEditOnMono(ByVal dg As DataGridView, ByVal refused As Boolean)
+        If refused AndAlso OnMono Then dg.CancelEdit()
+    End Sub
+
+    ''' <summary>
     ''' On Mono, makes a page's table take its grid's edits as on .NET, whose grid hands DBNull for an
     ''' emptied cell and writes a cell only when it was changed: Mono's grid hands "" (so AllowDBNull =
     ''' False never fired) and writes back every cell it leaves (so an unchanged row became modified).
     ''' </summary>
     Public Sub TakeGridEditsAsOnNet(ByVal table As DataTable)
-        If Type.GetType("Mono.Runtime") Is Nothing Then Return
+        If Not OnMono Then Return
         AddHandler table.ColumnChanging, AddressOf EmptyCellToNull
         AddHandler table.ColumnChanged, AddressOf UnchangedCellKept
     End Sub

@@ -103,10 +103,7 @@ Public Class ucStep4_UDM
     End Sub
 
     Private Sub dgUDM_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgUDM.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgUDM.BindingContext(dgUDM.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgUDM)
         ' Expects the grid to be bound directly to a DataTable; any other DataSource makes this
         ' cast fail.
         Dim dt As DataTable = CType(dgUDM.DataSource, DataTable)
@@ -140,8 +137,7 @@ Public Class ucStep4_UDM
             e.Cancel = True
 
         End If
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgUDM.CancelEdit()
+        DropRefusedEditOnMono(dgUDM, e.Cancel)
     End Sub
 
     Public Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)

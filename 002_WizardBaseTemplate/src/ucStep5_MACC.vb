@@ -101,10 +101,7 @@ Public Class ucStep5_MACC
     End Sub
 
     Private Sub dgMAC_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgMAC.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgMAC.BindingContext(dgMAC.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgMAC)
         ' Expects the grid to be bound directly to a DataTable. The Rows.Count test skips the
         ' new-row line, which has no DataRow yet.
         Dim dt As DataTable = CType(dgMAC.DataSource, DataTable)
@@ -136,8 +133,7 @@ Public Class ucStep5_MACC
             e.Cancel = True
 
         End If
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgMAC.CancelEdit()
+        DropRefusedEditOnMono(dgMAC, e.Cancel)
     End Sub
 
     Public Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)

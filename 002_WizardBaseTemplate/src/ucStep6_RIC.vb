@@ -124,10 +124,7 @@ Public Class ucStep6_RIC
     End Sub
 
     Private Sub dgRicette_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles dgRicette.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgRicette.BindingContext(dgRicette.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgRicette)
         Dim DtRIC As DataTable = CType(Me.dgRicette.DataSource, DataTable)
 
         ' Rows.Count excludes the grid's empty new-row line, so that line and rows in Added state
@@ -158,8 +155,7 @@ Public Class ucStep6_RIC
             MsgBox(ErrorMessage, MsgBoxStyle.Exclamation)
             e.Cancel = True
         End If
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgRicette.CancelEdit()
+        DropRefusedEditOnMono(dgRicette, e.Cancel)
     End Sub
 
     Public Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)

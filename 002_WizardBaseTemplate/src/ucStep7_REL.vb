@@ -124,10 +124,7 @@ Public Class ucStep7_REL
 
     End Sub
     Private Sub dgRelMac_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgRelMac.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgRelMac.BindingContext(dgRelMac.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgRelMac)
         Dim dt As DataTable
         Dim rw As DataRow
 
@@ -167,8 +164,7 @@ Public Class ucStep7_REL
             e.Cancel = True
         End If
 
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgRelMac.CancelEdit()
+        DropRefusedEditOnMono(dgRelMac, e.Cancel)
     End Sub
     Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)
         ' This call is required by the Windows Form Designer.

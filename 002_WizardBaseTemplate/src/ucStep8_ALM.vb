@@ -185,14 +185,11 @@ Public Class ucStep8_ALM
     End Sub
 
     Private Sub dgAllarmi_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgAllarmi.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgAllarmi.BindingContext(dgAllarmi.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgAllarmi)
         With CType(dgAllarmi.DataSource, DataTable)
             ' Duplica filters the table's view while it numbers the copy: Mono would open the current
             ' cell on each filtered row and write its value into the next row shown there.
-            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso .DefaultView.RowFilter <> "" Then e.Cancel = True
+            If OnMono AndAlso .DefaultView.RowFilter <> "" Then e.Cancel = True
             ' Existing rows lock columns 2 and 4, the machine ID and the alarm ID. Rows added
             ' since the last save, and the grid's new-row line (index equal to Rows.Count), stay
             ' editable in every column. The row is the one the grid shows, in any sort order.
@@ -228,8 +225,7 @@ Public Class ucStep8_ALM
             MsgBox(msg, MsgBoxStyle.Exclamation)
             e.Cancel = True
         End If
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgAllarmi.CancelEdit()
+        DropRefusedEditOnMono(dgAllarmi, e.Cancel)
     End Sub
 
     Public Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)

@@ -110,7 +110,7 @@ Public Class ucStep9_TURNI
             ' machine.
             If MsgBox(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Exclamation) = MsgBoxResult.Yes Then
                 ' Mono would open the current cell on each shift added and lose a row of the grid.
-                If Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.CurrentCell = Nothing
+                If OnMono Then dgTurni.CurrentCell = Nothing
                 _TURNI.CreaTurni(dlgCreazioneTurni.TabellaBase)
             End If
         End If
@@ -153,10 +153,7 @@ Public Class ucStep9_TURNI
     End Sub
 
     Private Sub dgTurni_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgTurni.CellBeginEdit
-        ' Mono's CurrencyManager holds the row that is current when the grid's list fills in an edit of
-        ' its own, which only choosing another row ends: ended here, so typed values are stored at
-        ' once, as on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.BindingContext(dgTurni.DataSource).EndCurrentEdit()
+        EndListEditOnMono(dgTurni)
         ' The row the grid shows, in any sort order; the table also holds the shifts deleted since
         ' the last save. The grid's new-row placeholder has no row, or one not yet in the table.
         Dim rv As DataRowView = TryCast(dgTurni.Rows(e.RowIndex).DataBoundItem, DataRowView)
@@ -274,8 +271,7 @@ Public Class ucStep9_TURNI
             MsgBox(GetCaption("msgFormatoOra"))
             e.Cancel = True
         End If
-        ' Mono would commit the refused value again after each message, without end: it is dropped.
-        If e.Cancel AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then dgTurni.CancelEdit()
+        DropRefusedEditOnMono(dgTurni, e.Cancel)
     End Sub
 
     Sub New(ByVal delChangeCaption As DelegateChangeMainCaption)
